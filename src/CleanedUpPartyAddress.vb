@@ -1,0 +1,11 @@
+Public Class CleanedUpPartyAddress
+    ''' <summary>
+    ''' Addresses tie to a party by PartyID, not to a document directly.
+    ''' </summary>
+    Public Property PartyID As Integer
+    Public Property Address1 As String
+    Public Property Address2 As String
+    Public Property City As String
+    Public Property State As String
+    Public Property Zip As String
+End Class
