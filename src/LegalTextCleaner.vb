@@ -1,3 +1,5 @@
+Imports System.Text.RegularExpressions
+
 ''' <summary>
 ''' Copies legal description fields into a CleanedUpLegal. It normalises township, range and
 ''' section, moves a "PART" legal into the notes, and cuts each value to its column limit.
@@ -140,6 +142,23 @@ Public Class LegalTextCleaner
         Next
 
         Return cleaned
+    End Function
+
+    ''' <summary>
+    ''' Writes each quarter call of a description the way DocumentXmlCleaner writes one, a half
+    ''' with a 2 and a quarter with a 4, and joins the calls without spaces: "N/2 NE" becomes
+    ''' "N2NE4" and "NE1/4 SW1/4" becomes "NE4SW4". Text that is not quarter calls comes back
+    ''' unchanged.
+    ''' </summary>
+    Private Shared Function FormatQuarters(ByVal legal As String) As String
+        Dim quarterCall As New Regex("^(N|S|E|W|NE|NW|SE|SW)(1?/?[24])?$", RegexOptions.IgnoreCase)
+        Dim calls As String() = legal.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
+        If calls.Length = 0 OrElse Not calls.All(Function(c) quarterCall.IsMatch(c)) Then Return legal
+
+        Return String.Concat(calls.Select(Function(c)
+                                              Dim direction As String = quarterCall.Match(c).Groups(1).Value.ToUpper()
+                                              Return direction & If(direction.Length = 1, "2", "4")
+                                          End Function))
     End Function
 
 End Class

@@ -159,66 +159,7 @@ Partial Public Class frmMain
                     nDocID = GetDocID(conDest, strDocNumber, nDeptID)
 
                     'If the doc does not exist, add it.
-                    If nDocID = 0 Then
-                        Dim dtCreatedDate As Date = Now.Date + Now.TimeOfDay
-                        Dim dtModDate As Date = Now.Date + Now.TimeOfDay
-                        Dim nCount2 As Integer = 1
-
-                        Dim nullDate As Date?
-                        ' Pages can be set here because the split loop above has already counted
-                        ' every page.
-                        Dim doc As New Document With {.DocNum = strDocNumber, .DocDate = nullDate, .RecDateTime = DateValue("1/1/1900"), _
-                                                      .DeptID = nDeptID, .Consideration = 0.0, .Notes = String.Empty, _
-                                                      .CreatorID = 1, .DateCreated = dtCreatedDate, _
-                                                      .DateModified = dtModDate, .DateReturned = nullDate, _
-                                                      .DateValidated = nullDate, .Pages = imageCount, .CustID = 0, _
-                                                      .UCCDesc = String.Empty, .ReturnTo = String.Empty, _
-                                                      .ReturnAddress1 = String.Empty, .ReturnAddress2 = String.Empty, _
-                                                      .ReturnCity = String.Empty, .ReturnState = String.Empty, _
-                                                      .ReturnZip = String.Empty, .FileNumber = String.Empty, _
-                                                      .OldDocNumber = String.Empty, .Paid = 0.0, _
-                                                      .eVendorID = 0, .ReceivedFrom = String.Empty, _
-                                                      .TitleNumber = String.Empty, .ReleasedBy = String.Empty, .ReceiptID = 0}
-                        Try
-                            DataController.Documents.StoreDocument(doc)
-                        Catch exc As Exception
-                            Me.WriteLogEntry("Exception occurred writing document " & strDocNumber & ": " & exc.Message)
-                        Finally
-                            ' Flushing in Finally keeps the log entry even when the store throws.
-                            ' mLogWriter must already be open before this method runs.
-                            mLogWriter.Flush()
-                        End Try
-
-                        'Double-Check the existance of the document and log accordingly.
-                        nDocID = GetDocID(conDest, strDocNumber, nDeptID)
-                        Dim lstLogs As New List(Of EventLog)
-                        Dim eventLogConverted = New EventLog() With {.Title = "Converted", _
-                                                      .Details = String.Concat("Document ", strDocNumber, " was converted into Document Pro."), _
-                                                      .ItemType = 2, .EventDateTime = Now.ToLongTimeString & " " & Now.ToShortDateString, _
-                                                      .UserID = 1, .ItemID = nDocID, .WorkStation = GetMachineName()}
-                        lstLogs.Add(eventLogConverted)
-
-                        Dim stCreatedNew = New EventLog() With {.Title = "Created", _
-                                                      .Details = String.Concat("Document ", strDocNumber, " created."), _
-                                                      .ItemType = 2, .EventDateTime = DateValue("1/1/1900"), _
-                                                      .ItemID = nDocID, .UserID = 1, .WorkStation = GetMachineName()}
-                        lstLogs.Add(stCreatedNew)
-
-                        If nCount2 > 1 Then
-                            Dim stModifyNew = New EventLog() With {.Title = "Modified", _
-                                                      .Details = String.Concat("Document ", strDocNumber, " was modified."), _
-                                                      .ItemType = 2, .EventDateTime = dtCreatedDate, _
-                                                      .ItemID = nDocID, .UserID = 1, _
-                                                      .WorkStation = String.Empty}
-                            lstLogs.Add(stModifyNew)
-                        End If
-
-                        DataController.EventLogProvider.StoreEventLogs(lstLogs)
-
-                        Dim nInstID As Integer = GetInstIDByCode(conDest, "MARRIAGE LIC")
-                        Dim docInst = New DocumentInstrument() With {.DocumentId = nDocID, .InstrumentId = nInstID, .Book = String.Empty, .Page = String.Empty}
-                        DataController.DocumentInstruments.StoreDocumentInstrument(docInst)
-                    End If
+                    If nDocID = 0 Then nDocID = AddMarriageLicenseDocument(conDest, strDocNumber, nDeptID, imageCount)
 
                     ' Without a document the pages are filed under the 1900\Jan\01 folder.
                     If nDocID > 0 Then
@@ -261,6 +202,72 @@ Partial Public Class frmMain
         conText.Dispose()
 
     End Sub
+
+    ''' <summary>
+    ''' Creates a marriage license document with its event logs and its MARRIAGE LIC instrument,
+    ''' and returns its id, 0 when it could not be stored.
+    ''' </summary>
+    Private Function AddMarriageLicenseDocument(ByVal conDest As OleDbConnection, ByVal strDocNumber As String, ByVal nDeptID As Integer, ByVal imageCount As Integer) As Integer
+        Dim nDocID As Integer
+        Dim dtCreatedDate As Date = Now.Date + Now.TimeOfDay
+        Dim dtModDate As Date = Now.Date + Now.TimeOfDay
+        Dim nCount2 As Integer = 1
+
+        Dim nullDate As Date?
+        ' Pages can be set here because the caller has already counted every page.
+        Dim doc As New Document With {.DocNum = strDocNumber, .DocDate = nullDate, .RecDateTime = DateValue("1/1/1900"), _
+                                      .DeptID = nDeptID, .Consideration = 0.0, .Notes = String.Empty, _
+                                      .CreatorID = 1, .DateCreated = dtCreatedDate, _
+                                      .DateModified = dtModDate, .DateReturned = nullDate, _
+                                      .DateValidated = nullDate, .Pages = imageCount, .CustID = 0, _
+                                      .UCCDesc = String.Empty, .ReturnTo = String.Empty, _
+                                      .ReturnAddress1 = String.Empty, .ReturnAddress2 = String.Empty, _
+                                      .ReturnCity = String.Empty, .ReturnState = String.Empty, _
+                                      .ReturnZip = String.Empty, .FileNumber = String.Empty, _
+                                      .OldDocNumber = String.Empty, .Paid = 0.0, _
+                                      .eVendorID = 0, .ReceivedFrom = String.Empty, _
+                                      .TitleNumber = String.Empty, .ReleasedBy = String.Empty, .ReceiptID = 0}
+        Try
+            DataController.Documents.StoreDocument(doc)
+        Catch exc As Exception
+            Me.WriteLogEntry("Exception occurred writing document " & strDocNumber & ": " & exc.Message)
+        Finally
+            ' Flushing in Finally keeps the log entry even when the store throws.
+            ' mLogWriter must already be open before this method runs.
+            mLogWriter.Flush()
+        End Try
+
+        'Double-Check the existance of the document and log accordingly.
+        nDocID = GetDocID(conDest, strDocNumber, nDeptID)
+        Dim lstLogs As New List(Of EventLog)
+        Dim eventLogConverted = New EventLog() With {.Title = "Converted", _
+                                      .Details = String.Concat("Document ", strDocNumber, " was converted into Document Pro."), _
+                                      .ItemType = 2, .EventDateTime = Now.ToLongTimeString & " " & Now.ToShortDateString, _
+                                      .UserID = 1, .ItemID = nDocID, .WorkStation = GetMachineName()}
+        lstLogs.Add(eventLogConverted)
+
+        Dim stCreatedNew = New EventLog() With {.Title = "Created", _
+                                      .Details = String.Concat("Document ", strDocNumber, " created."), _
+                                      .ItemType = 2, .EventDateTime = DateValue("1/1/1900"), _
+                                      .ItemID = nDocID, .UserID = 1, .WorkStation = GetMachineName()}
+        lstLogs.Add(stCreatedNew)
+
+        If nCount2 > 1 Then
+            Dim stModifyNew = New EventLog() With {.Title = "Modified", _
+                                      .Details = String.Concat("Document ", strDocNumber, " was modified."), _
+                                      .ItemType = 2, .EventDateTime = dtCreatedDate, _
+                                      .ItemID = nDocID, .UserID = 1, _
+                                      .WorkStation = String.Empty}
+            lstLogs.Add(stModifyNew)
+        End If
+
+        DataController.EventLogProvider.StoreEventLogs(lstLogs)
+
+        Dim nInstID As Integer = GetInstIDByCode(conDest, "MARRIAGE LIC")
+        Dim docInst = New DocumentInstrument() With {.DocumentId = nDocID, .InstrumentId = nInstID, .Book = String.Empty, .Page = String.Empty}
+        DataController.DocumentInstruments.StoreDocumentInstrument(docInst)
+        Return nDocID
+    End Function
 
     ''' <summary>
     ''' Walks every subfolder of the source path, reads each .000 index as delimited text, and moves

@@ -99,7 +99,7 @@ Partial Public Class frmMain
             Dim colInstruments As New List(Of DirtyFieldData)
             ' Rows with a null description are skipped entirely, with no instrument stored and no
             ' log entry.
-            If rdr.Item("InstrumentDescription") IsNot Convert.DBNull Then
+            If rdr.Item("InstrumentDescription") IsNot System.Convert.DBNull Then
                 sInstrName = Trim(rdr.Item("InstrumentDescription")) & String.Empty
                 fdtName = New DirtyFieldData
                 fdtName.DataType = ConvertedDataType.String
@@ -358,7 +358,7 @@ Partial Public Class frmMain
             sState = (rdr.Item("State") & "")
             ' Only a non-null Zip is trimmed, since a DBNull value cannot be converted to a string
             ' for Trim.
-            If rdr.Item("Zip") IsNot Convert.DBNull Then
+            If rdr.Item("Zip") IsNot System.Convert.DBNull Then
                 sZip = Trim(rdr.Item("Zip")) & ""
             Else
                 sZip = ""

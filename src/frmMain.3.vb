@@ -11,7 +11,9 @@ Imports ConversionStorage
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
+    Private mLogFile As FileStream
     Private mLogWriter As StreamWriter
+    Private mLastUpdate As Date
     Private mWarning As Boolean
 
     Private sWhere As String

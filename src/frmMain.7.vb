@@ -68,13 +68,13 @@ Partial Public Class frmMain
 
             ' strRecNum is reset per row, so a null number looks up an empty receiving number and
             ' does not reuse the previous row's document.
-            If dr("ReceivingNumber") IsNot Convert.DBNull Then
+            If dr("ReceivingNumber") IsNot System.Convert.DBNull Then
                 strRecNum = Trim(CType(dr("ReceivingNumber"), String)) & String.Empty
             End If
             intDocID = GetDocID(conDest, strRecNum, intDeptID)
             UpdateStatus("Converting UCC Notes for doc " & strRecNum, False)
 
-            If dr("Comment") IsNot Convert.DBNull Then
+            If dr("Comment") IsNot System.Convert.DBNull Then
                 strComment = Trim(CType(dr("Comment"), String)) & String.Empty
             End If
 

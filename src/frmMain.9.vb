@@ -371,27 +371,27 @@ Partial Public Class frmMain
             ' variable is then overwritten with the resulting PartyID.
             partyID = GetPartyID(conDest, docID, partyID)
 
-            If reader.Item("Addr1") IsNot Convert.DBNull Then
+            If reader.Item("Addr1") IsNot System.Convert.DBNull Then
                 address1 = Trim(reader.Item("Addr1")) & ""
             Else
                 address1 = ""
             End If
-            If reader.Item("Addr2") IsNot Convert.DBNull Then
+            If reader.Item("Addr2") IsNot System.Convert.DBNull Then
                 address2 = Trim(reader.Item("Addr2")) & ""
             Else
                 address2 = ""
             End If
-            If reader.Item("City") IsNot Convert.DBNull Then
+            If reader.Item("City") IsNot System.Convert.DBNull Then
                 city = Trim(reader.Item("City")) & ""
             Else
                 city = ""
             End If
-            If reader.Item("State") IsNot Convert.DBNull Then
+            If reader.Item("State") IsNot System.Convert.DBNull Then
                 state = Trim(reader.Item("State")) & ""
             Else
                 state = ""
             End If
-            If reader.Item("Zip") IsNot Convert.DBNull Then
+            If reader.Item("Zip") IsNot System.Convert.DBNull Then
                 zip = Trim(reader.Item("Zip")) & ""
             Else
                 zip = ""
@@ -487,7 +487,7 @@ Partial Public Class frmMain
                 docNumber = tmp.ToString()
             End If
 
-            If reader.Item("RelatedDocNum") IsNot Convert.DBNull Then
+            If reader.Item("RelatedDocNum") IsNot System.Convert.DBNull Then
                 relatedDocNumber = Trim(reader.Item("RelatedDocNum")) & ""
                 If IsNumeric(relatedDocNumber) Then
                     tmp = Val(relatedDocNumber & "")

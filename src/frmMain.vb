@@ -144,7 +144,7 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         LoadSettings()
         ' Departments are loaded only when a destination database name has been saved.
         If Me.txtDestDatabase.Text <> "" Then
