@@ -248,12 +248,13 @@ Partial Public Class frmMain
         conText.ConnectionString = TEXT_CONSTR & sourcePath
         conText.Open()
         cmdText.Connection = conText
-        cmdText.CommandText = "SELECT * FROM " & indexFile & " ORDER BY ReceivingNumber, FileName"
         Dim nStartRecNuB As Integer = Val(Me.txtReceiving.Text & String.Empty)
+        Dim strAdd As String = String.Empty
         If nStartRecNuB > 0 Then
-            cmdText.CommandText = "SELECT * FROM " & indexFile & " WHERE ReceivingNumber >= ? ORDER BY ReceivingNumber, FileName"
+            strAdd = " WHERE ReceivingNumber >= ?"
             cmdText.Parameters.AddWithValue("ReceivingNumber", nStartRecNuB)
         End If
+        cmdText.CommandText = "SELECT * FROM " & indexFile & strAdd & " ORDER BY ReceivingNumber, FileName"
         daText.SelectCommand = cmdText
         daText.Fill(dtText)
 
