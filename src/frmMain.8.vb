@@ -478,14 +478,6 @@ Partial Public Class frmMain
                 fieldList.Add(fieldData)
             End If
 
-            ' get new sort order
-            If strDocNumber <> strLastDocNumber Then
-                strSQL = "SELECT MAX(Sort) FROM Legals WHERE DocID = " & lngNewDocID
-                cmdDest.CommandText = strSQL
-                lngSort = Val(cmdDest.ExecuteScalar() & String.Empty)
-            End If
-            lngSort = lngSort + 1
-
             ' clean up and correct any errors
             result = LegalTextCleaner.Clean(fieldList)
 

@@ -550,7 +550,6 @@ Partial Class frmMain
         '
         'frmMain
         '
-        Me.AcceptButton = Me.btnConvert
         Me.ClientSize = New System.Drawing.Size(784, 488)
         Me.Controls.Add(Me.lblVersion)
         Me.Controls.Add(Me.btnConvert)

@@ -12,7 +12,7 @@ Module modMain
         cmd.Connection = con
         cmd.CommandText = sql
         For Each value In values
-            cmd.Parameters.AddWithValue("?", value)
+            cmd.Parameters.AddWithValue("?", If(value, DBNull.Value))
         Next
         Lookup = cmd.ExecuteScalar()
         cmd.Dispose()
@@ -109,7 +109,7 @@ Module modMain
     ''' The party of the document whose SortOrder is the given record number.
     ''' </summary>
     Public Function GetPartyID(ByVal con As OleDbConnection, ByVal docID As Integer, ByVal sortOrder As Integer) As Integer
-        Return Val(Lookup(con, "SELECT PartyID FROM Parties WHERE DocID = ? AND SortOrder = ?", docID, sortOrder) & String.Empty)
+        Return Val(Lookup(con, "SELECT PartyID FROM Parties WHERE DocID = ? AND PartyType = 2 AND SortOrder = ?", docID, sortOrder) & String.Empty)
     End Function
 
     Public Function GetMachineName() As String

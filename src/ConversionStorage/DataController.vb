@@ -73,14 +73,16 @@ Namespace Global.ConversionStorage
 
     Public Class DocumentProvider
         ''' <summary>
-        ''' The creator is also recorded as the last user to modify the document.
+        ''' The creator is also recorded as the last user to modify the document; the return label
+        ''' is flagged on and eRecorded is 0.
         ''' </summary>
         Public Sub StoreDocument(ByVal doc As Document)
             DataController.Execute("INSERT INTO Documents ([DocNumber], [DepartmentID], [Pages], [DocumentDate], [RecordDateTime], " & _
                 "[CustomerID], [Notes], [Consideration], [UCCDesc], [ReturnTo], [ReturnAdd1], [ReturnAdd2], [ReturnCity], " & _
                 "[ReturnState], [ReturnZip], [DateReturned], [CreateDateTime], [CreatorID], [LastModDateTime], [LastModID], " & _
-                "[ReceiptID], [FileNumber], [OldDocNumber], [Paid], [eVendorID], [ReceivedFrom], [TitleNumber], [ReleasedBy], " & _
-                "[DateValidated]) VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?)", _
+                "[PrintReturnLabel], [eRecorded], [ReceiptID], [FileNumber], [OldDocNumber], [Paid], [eVendorID], [ReceivedFrom], " & _
+                "[TitleNumber], [ReleasedBy], " & _
+                "[DateValidated]) VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, 1, 0, ?, ?, ?, ?, ?, ?, ?, ?, ?)", _
                 doc.DocNum, doc.DeptID, doc.Pages, doc.DocDate, doc.RecDateTime, doc.CustID, doc.Notes, doc.Consideration, _
                 doc.UCCDesc, doc.ReturnTo, doc.ReturnAddress1, doc.ReturnAddress2, doc.ReturnCity, doc.ReturnState, _
                 doc.ReturnZip, doc.DateReturned, doc.DateCreated, doc.CreatorID, doc.DateModified, doc.CreatorID, _

@@ -112,6 +112,8 @@ Namespace Global.System.Data.OleDb
         Function Create(ByVal sql As String, ByVal database As SqliteConnection, ByVal values As List(Of Object)) As SqliteCommand
             Dim cmd As New SqliteCommand(sql, database)
             For Each value In values
+                ' As the real provider does, a parameter left without a value is refused.
+                If value Is Nothing Then Throw New InvalidOperationException("Parameter ?_" & (cmd.Parameters.Count + 1) & " has no default value.")
                 cmd.Parameters.Add(New SqliteParameter With {.Value = value})
             Next
             Return cmd

@@ -44,8 +44,8 @@ Public Class TextStepTests
 
             w.Convert(w.Form.chkDocs)
 
-            Assert.Equal({"1|123|1|3|03/01/2010 00:00:00|03/04/2010 00:00:00|NICE HOUSE" & NL & "NUMBER OF WITNESSES: 2|1500.5|1"},
-                         w.Rows("SELECT DocID, DocNumber, DepartmentID, Pages, DocumentDate, RecordDateTime, Notes, Consideration, CreatorID FROM Documents"))
+            Assert.Equal({"1|123|1|3|03/01/2010 00:00:00|03/04/2010 00:00:00|NICE HOUSE" & NL & "NUMBER OF WITNESSES: 2|1500.5|1|1|0"},
+                         w.Rows("SELECT DocID, DocNumber, DepartmentID, Pages, DocumentDate, RecordDateTime, Notes, Consideration, CreatorID, PrintReturnLabel, eRecorded FROM Documents"))
             Assert.Equal({"JDOE||1|1"}, w.Rows("SELECT UserName, FullName, Active, CashDrawerID FROM Users"))
             Assert.Equal({"WD|WD"}, w.Rows("SELECT Name, Code FROM Instruments"))
             Assert.Equal({"1|1|12|10|1"}, w.Rows("SELECT DocID, InstrumentID, Book, Page, IsPrimary FROM DocInstruments"))
@@ -63,11 +63,11 @@ Public Class TextStepTests
             w.Source("CCCCA2CPP_CCA2CPP.TXT", "ReceivingNumber,SeqNumber,MunicipalityCode,SubdivisionCode,BlockNumber,BlockNumberLetter,LotNumber,LotNumberLetter,PlattedComments",
                      "123,1,SPR,OAK,12,A,7,,CORNER LOT")
             w.Source("CCCCA1CPP_CCA1CPP.TXT", "ReceivingNumber,SequenceNumber-Unplatted,Section,Township,North-LetterN,Range,West-LetterW,Comments,QuarterDescription",
-                     "123,1,5,012,N,34,W,FARM,N/2 NE")
+                     "123,1,5,012,N,34,W,FARM,N/2 NE", "123,2,6,012,N,34,W,,")
 
             w.Convert(w.Form.chkSubdiv, w.Form.chkLegal)
 
-            Assert.Equal({"1|1|1|7|12A|||||CORNER LOT|1", "1|0|0|||12N|34W|05|N2NE4|FARM|2"},
+            Assert.Equal({"1|1|1|7|12A|||||CORNER LOT|1", "1|0|0|||12N|34W|05|N2NE4|FARM|2", "1|0|0|||12N|34W|06|||3"},
                          w.Rows("SELECT DocID, CityID, SubdivisionID, Lot, Block, Twp, Rge, Sec, Legal, Notes, Sort FROM Legals"))
         End Using
     End Sub
@@ -88,15 +88,15 @@ Public Class TextStepTests
     End Sub
 
     <Fact>
-    Public Sub PartyAddressesGoToTheDocumentsParty()
+    Public Sub PartyAddressesGoToTheDocumentsGrantee()
         Using w As New Workspace
             w.Execute("INSERT INTO Documents (DocNumber, DepartmentID, ReceiptID) VALUES ('123', 1, 0)")
-            w.Execute("INSERT INTO Parties (DocID, PartyName, PartyType, SortOrder) VALUES (1, 'SMITH', 1, 2)")
-            w.Source("rcgrna.txt", "DocNumber,GFlag,GRec,Addr1,Addr2,City,State,Zip", "000123,1,2,1 MAIN ST,APT 4,SPRINGFIELD,IL,627011234")
+            w.Execute("INSERT INTO Parties (DocID, PartyName, PartyType, SortOrder) VALUES (1, 'SMITH', 1, 1), (1, 'JONES', 2, 1)")
+            w.Source("rcgrna.txt", "DocNumber,GFlag,GRec,Addr1,Addr2,City,State,Zip", "000123,2,1,1 MAIN ST,APT 4,SPRINGFIELD,IL,627011234")
 
             w.Convert(w.Form.chkPartyAddress)
 
-            Assert.Equal({"1|1 MAIN ST|APT 4|SPRINGFIELD|IL|62701-1234"}, w.Rows("SELECT PartyID, Address1, Address2, City, State, Zip FROM PartyAddresses"))
+            Assert.Equal({"2|1 MAIN ST|APT 4|SPRINGFIELD|IL|62701-1234"}, w.Rows("SELECT PartyID, Address1, Address2, City, State, Zip FROM PartyAddresses"))
         End Using
     End Sub
 
