@@ -106,7 +106,7 @@ Module modMain
     End Function
 
     ''' <summary>
-    ''' The party of the document whose SortOrder is the given record number.
+    ''' The grantee of the document whose SortOrder is the given record number.
     ''' </summary>
     Public Function GetPartyID(ByVal con As OleDbConnection, ByVal docID As Integer, ByVal sortOrder As Integer) As Integer
         Return Val(Lookup(con, "SELECT PartyID FROM Parties WHERE DocID = ? AND PartyType = 2 AND SortOrder = ?", docID, sortOrder) & String.Empty)
