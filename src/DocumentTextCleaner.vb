@@ -33,7 +33,7 @@ Public Class DocumentTextCleaner
                     End If
 
                 Case "RecordDate"
-                    Dim dString As String = df.SingleValue.ToString
+                    Dim dString As String = df.SingleValue & String.Empty
                     If (IsDate(dString)) AndAlso Year(CDate(dString)) > 1800 Then
                         dirtyDocument.RecordDateTime = CDate(df.SingleValue)
                     Else

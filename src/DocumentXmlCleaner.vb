@@ -162,10 +162,9 @@ Public Class DocumentXmlCleaner
                         If recDate.EndsWith("T") Then
                             recDate = Trim(recDate.Substring(0, recDate.Length - 3)).ToString
                         End If
-                        ' DateValue throws on text it cannot parse, including an empty string, so
-                        ' a RecordingDate must always hold a parseable date. The output follows
-                        ' the current culture, for example "3/4/2012 2:05:00 PM" under en-US.
-                        If IsDate(DateValue(recDate)) Then recDate = CDate(DateValue(recDate)).ToShortDateString & " " & CDate(TimeValue(recDate)).ToLongTimeString
+                        ' Text that is not a date is kept as it is. The output follows the
+                        ' current culture, for example "3/4/2012 2:05:00 PM" under en-US.
+                        If IsDate(recDate) Then recDate = CDate(DateValue(recDate)).ToShortDateString & " " & CDate(TimeValue(recDate)).ToLongTimeString
                         .RecordDateTime = recDate
                     Case "DocDate"
                         Dim docDate As String = dirtyDocumentField.SingleValue
@@ -719,22 +718,21 @@ Public Class DocumentXmlCleaner
                         End If
 
 
-                        ' DateValue runs before IsDate, so an unparseable date of birth throws
-                        ' instead of being kept as it is.
-                        If IsDate(DateValue(dateString)) Then
+                        ' An unparseable date of birth is left unset.
+                        If IsDate(dateString) Then
                             dateString = CDate(DateValue(dateString)).ToShortDateString
+                            .GroomDOB = dateString
                         End If
-                        .GroomDOB = dateString
                     Case "BrideDateOfBirth"
                         Dim dateString As String = dirtyDocumentField.SingleValue
                         If dateString.EndsWith("T") Then
                             dateString = Trim(dateString.Substring(0, dateString.Length - 3)).ToString
                         End If
 
-                        If IsDate(DateValue(dateString)) Then
+                        If IsDate(dateString) Then
                             dateString = CDate(DateValue(dateString)).ToShortDateString
+                            .BrideDOB = dateString
                         End If
-                        .BrideDOB = dateString
                     Case "GroomDivorcedDate"
                         Dim dateString As String = dirtyDocumentField.SingleValue
                         ' Drops the first character of this four-character prefix, so
@@ -900,7 +898,7 @@ Public Class DocumentXmlCleaner
                             If String.IsNullOrEmpty(saxRow("SixtyFour")) = False Then
                                 saxRow("Remarks") = saxRow("SixtyFour") & saxRow("Sixteen") & saxRow("Quarter")
                             Else
-                                saxRow("Legal") = saxRow("Sixteen") & saxRow("Quarter")
+                                saxRow("Remarks") = saxRow("Sixteen") & saxRow("Quarter")
                             End If
                             Exit For
                         End If

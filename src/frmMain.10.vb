@@ -76,6 +76,7 @@ Partial Public Class frmMain
         If String.IsNullOrEmpty(DepartmentName) = True Then
             MessageBox.Show("Please select a department from the list.")
             mWarning = True
+            conText.Close()
             Exit Sub
         End If
         Dim nDeptID As Integer
@@ -96,6 +97,7 @@ Partial Public Class frmMain
         daText.Fill(dtText)
 
         Dim strTempPath As String = Nothing
+        Dim strPreviousDocNumber As String = String.Empty
 
         For Each row As Object In dtText.Rows
             'Build the file path and name.
@@ -123,13 +125,16 @@ Partial Public Class frmMain
                 plainName = strDocNumber
 
                 Dim imageSrc As New Atalasoft.Imaging.FileSystemImageSource(sourcePath & strFileName, True)
-                Dim imageCount As Integer = 0
+                ' imageCounter holds the pages filed from the document's earlier files, so the
+                ' pages of a second file with the same receiving number follow them.
+                If strDocNumber <> strPreviousDocNumber Then imageCounter = 0
+                strPreviousDocNumber = strDocNumber
+                Dim imageCount As Integer = imageCounter
 
                 ' Loop through the images in the image source file.
                 While imageSrc.HasMoreImages()
                     ' Count the images.
                     imageCount += 1
-                    imageCounter = 0
 
                     ' Acquire the next image from the source.
                     Dim existingFileName As String = String.Format("{0}-{1}.tif", plainName, imageCount.ToString.PadLeft(4, "0"c))
@@ -150,7 +155,7 @@ Partial Public Class frmMain
                 ' The document lookup runs once per page. Only the first page creates the document
                 ' and later pages find it. If StoreDocument failed, the id is still 0 and the next
                 ' page tries to create it again.
-                For nCount As Integer = 1 To imageCount
+                For nCount As Integer = imageCounter + 1 To imageCount
                     Dim strSeqNum As String = nCount.ToString.PadLeft(4, "0")
                     Dim strNewFileName As String = String.Format("{0}-{1}.tif", plainName, strSeqNum)
 
@@ -192,6 +197,7 @@ Partial Public Class frmMain
                         End If
                     Next
                 Next
+                imageCounter = imageCount
             Else
                 Me.WriteLogEntry("Image " & strFileName & " not found")
             End If
@@ -231,6 +237,7 @@ Partial Public Class frmMain
             DataController.Documents.StoreDocument(doc)
         Catch exc As Exception
             Me.WriteLogEntry("Exception occurred writing document " & strDocNumber & ": " & exc.Message)
+            Return 0
         Finally
             ' Flushing in Finally keeps the log entry even when the store throws.
             ' mLogWriter must already be open before this method runs.
@@ -364,14 +371,9 @@ Partial Public Class frmMain
                 If Not File.Exists(strPath & "\" & strFileName) Then txtFile.CopyTo(strPath & "\" & strFileName)
 
                 'Check for a starting receiving number
+                ' DocNumber is declared Text in Schema.ini, so rows below the start are skipped by
+                ' their numeric value in the loop below, not compared as text in the query.
                 Dim nStartRecNuB As Integer = Val(Me.txtReceiving.Text & String.Empty)
-                Dim strAdd As String = String.Empty
-
-                If nStartRecNuB > 0 Then
-                    ' DocNumber is declared Text in Schema.ini and the value is quoted, so this
-                    ' compares as text. With a start of 500, "1000" is left out and "6" is kept.
-                    strAdd = " WHERE DocNumber >= '" & nStartRecNuB & "'"
-                End If
 
                 ' The table is reused for each index file. Clear drops the rows and keeps the
                 ' columns.
@@ -379,7 +381,7 @@ Partial Public Class frmMain
                 ' The order by DocNumber keeps each document's pages together, and the page
                 ' counter restarts whenever the doc number changes. Page numbers depend on this
                 ' order.
-                strSQL = "SELECT * FROM " & strFileName & " " & strAdd & " ORDER BY DocNumber, FileName, Book, Page"
+                strSQL = "SELECT * FROM " & strFileName & " ORDER BY DocNumber, FileName, Book, Page"
                 cmdText.CommandText = strSQL
                 daText.SelectCommand = cmdText
                 daText.Fill(dtText)
@@ -387,6 +389,7 @@ Partial Public Class frmMain
                 Dim strPreviousDocNuB As String
                 Dim nDocID, nCount As Integer
                 For Each row As Object In dtText.Rows
+                    If Val(row("DocNumber") & String.Empty) < nStartRecNuB Then Continue For
                     'Build the file path and name.
                     Dim strFileName2 As String = CStr(row("FileName"))
 
@@ -411,12 +414,18 @@ Partial Public Class frmMain
                     'Copy the new image to the tiff directories.
                     Dim docFolder As DirectoryInfo = New DirectoryInfo(strPath)
                     Dim CreateDate As String = row("Created") & String.Empty
-                    If (String.IsNullOrEmpty(CreateDate) = False) Then
+                    If CreateDate.Length >= 8 Then
                         ' Created is expected as yyyyMMdd, for example "20140305" becomes
-                        ' "2014-03-05". An empty value stays empty, and DateValue then throws.
+                        ' "2014-03-05". A shorter value is left as it is.
                         CreateDate = Microsoft.VisualBasic.Left(CreateDate, 4) & "-" & CreateDate.Substring(4, 2) & "-" & Microsoft.VisualBasic.Right(CreateDate, 2)
                     End If
-                    Dim fileDate As Date = DateValue(CreateDate)
+                    ' A value that is not a date files the page under 1900\Jan\01.
+                    Dim fileDate As Date = DateValue("1/1/1900")
+                    If IsDate(CreateDate) Then
+                        fileDate = DateValue(CreateDate)
+                    Else
+                        Me.WriteLogEntry(strDocNumber & "> Invalid created date " & CreateDate & ". Defaulting to 1/1/1900.")
+                    End If
                     ' Month folders use the abbreviated month name.
                     Dim relativeFilePath As String = DepartmentName & "\" & Format(fileDate, "yyyy\\MMM\\dd")
                     Dim strNewPath As String = sRscPath & relativeFilePath
@@ -476,6 +485,7 @@ Partial Public Class frmMain
         End While
 
         dr.Close()
+        conDest.Close()
 
     End Sub
 #End Region

@@ -162,6 +162,7 @@ Partial Public Class frmMain
                 DataController.Documents.StoreDocument(doc)
             Catch ex As Exception
                 WriteLogEntry("Exception occurred writing document " & docNumber & ": " & ex.Message)
+                Continue For
             Finally
                 mLogWriter.Flush()
             End Try

@@ -106,7 +106,7 @@ Partial Public Class frmMain
                 fdtName.FieldName = "InstrumentName"
                 fdtName.SingleValue = sInstrName
                 colInstruments.Add(fdtName)
-                sInstrCode = Trim(rdr.Item("InstrumentCode")) & String.Empty
+                sInstrCode = Trim(rdr.Item("InstrumentCode") & String.Empty)
                 fdtName = New DirtyFieldData
                 fdtName.DataType = ConvertedDataType.String
                 fdtName.FieldName = "InstrumentCode"
@@ -211,7 +211,7 @@ Partial Public Class frmMain
             Try
                 cmdDest.ExecuteNonQuery()
             Catch ex As Exception
-
+                WriteLogEntry("Exception occurred writing subdivision " & sSubName & ": " & ex.Message)
             End Try
 
         End While
@@ -308,11 +308,11 @@ Partial Public Class frmMain
                 nCityID & ", '" & SqlSafe(sSubCode) & "', '" & SqlSafe(sSubName) & "')"
             cmdDest.CommandText = sSQL
 
-            ' A failed subdivision insert is dropped without a log entry, and the loop goes on.
+            ' A failed subdivision insert is logged, and the loop goes on.
             Try
                 cmdDest.ExecuteNonQuery()
             Catch ex As Exception
-
+                WriteLogEntry("Exception occurred writing subdivision " & sSubName & ": " & ex.Message)
             End Try
 
         End While
@@ -373,7 +373,7 @@ Partial Public Class frmMain
                     WriteLogEntry("Invalid zip code " & sZip & " for " & sName)
                 End If
             End If
-            sCode = Trim(rdr.Item("CustCode")) & ""
+            sCode = Trim(rdr.Item("CustCode") & "")
 
             UpdateStatus("Converting customer " & sName)
 

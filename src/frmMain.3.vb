@@ -134,8 +134,8 @@ Partial Public Class frmMain
         Do While rsSrc.Read()
 
             ' Rows below the start number are skipped here rather than in the query. A start of 0
-            ' keeps every row.
-            If rsSrc.Item("ReceivingNumber") >= iStartDocNumber Then
+            ' keeps every row. Val reads a null or non-numeric number as 0.
+            If Val(rsSrc.Item("ReceivingNumber") & "") >= iStartDocNumber Then
 
                 'Val 000001 becomes 1
                 'is it a valid number?
@@ -181,10 +181,14 @@ Partial Public Class frmMain
                     lUserID = GetUserID(conDest, sUserName)
                 End If
 
-                ' The filing stamp is split into date and time, then joined again further down.
-                sRecordDate = DateValue(Trim(rsSrc.Item("FilingDate-ISO")) & "")
-
-                sRecordTime = TimeValue(Trim(rsSrc.Item("FilingDate-ISO")) & "")
+                ' The filing stamp is split into date and time, then joined again further down. A
+                ' stamp that is not a date is left for the check below.
+                sRecordDate = Trim(rsSrc.Item("FilingDate-ISO") & "")
+                sRecordTime = ""
+                If IsDate(sRecordDate) Then
+                    sRecordTime = TimeValue(sRecordDate)
+                    sRecordDate = DateValue(sRecordDate)
+                End If
 
 
                 sCode = rsSrc.Item("InstrumentCode") & ""
@@ -283,11 +287,12 @@ Partial Public Class frmMain
 
 
                 Try
-                    ' A failed insert is only logged and the row carries on. The id lookup below
-                    ' then decides whether the dependent rows are written.
+                    ' A failed insert is logged and the row is skipped, so nothing is written
+                    ' against another document with this number.
                     cmDest.ExecuteNonQuery()
                 Catch ex As Exception
                     WriteLogEntry("Exception occurred writing document " & sDocNumber & ": " & ex.Message)
+                    Continue Do
                 Finally
                     mLogWriter.Flush()
                 End Try
@@ -372,8 +377,8 @@ Partial Public Class frmMain
                     End If
                 End If
 
-                ' This lookup runs even when the document insert failed, so an unknown code is
-                ' still added to Instruments.
+                ' This lookup runs even when no document was found, so an unknown code is still
+                ' added to Instruments.
                 lInstID = GetInstIDByCode(conDest, sCode)
 
                 ' A missing code is added with the code as both name and code and BookTypeID 0,
@@ -418,9 +423,9 @@ Partial Public Class frmMain
                 End If
 
                 ' Record doc instruments
-                sBook = Trim(rsSrc.Item("FromBookNumber")) & String.Empty
+                sBook = Trim(rsSrc.Item("FromBookNumber") & String.Empty)
 
-                sPage = Trim(rsSrc.Item("FromPageNumber")) & String.Empty
+                sPage = Trim(rsSrc.Item("FromPageNumber") & String.Empty)
 
                 ' A book or page that is numerically zero, such as "0000", is stored as empty.
                 ' Non-numeric values are kept as they are.

@@ -103,7 +103,7 @@ Partial Public Class frmMain
         Do While rsSrc.Read
             ' Rows with a null ReceivingNumber are skipped. The start number is checked again
             ' here, in addition to the SQL filter.
-            If Not rsSrc.Item("ReceivingNumber") Is DBNull.Value AndAlso (String.IsNullOrEmpty(strStartDocNumber) Or rsSrc.Item("ReceivingNumber") >= Val(strStartDocNumber & "")) Then
+            If Not rsSrc.Item("ReceivingNumber") Is DBNull.Value AndAlso (String.IsNullOrEmpty(strStartDocNumber) Or Val(rsSrc.Item("ReceivingNumber") & "") >= Val(strStartDocNumber & "")) Then
                 Dim documentFields As New List(Of DirtyFieldData)
                 strDocNumber = rsSrc.Item("ReceivingNumber").ToString
                 ' Only the first row of each run of equal receiving numbers becomes a document;
@@ -142,6 +142,8 @@ Partial Public Class frmMain
                     End If
 
                     'USER ID
+                    ' A null user leaves no user, rather than the previous document's.
+                    lngUserID = 0
                     If Not rsSrc.Item("User") Is DBNull.Value Then
                         strUserName = rsSrc.Item("User") & String.Empty
                         lngUserID = GetUserID(conDest, strUserName)
@@ -176,6 +178,7 @@ Partial Public Class frmMain
 
 
                     'INSTRUMENTCODE
+                    strInstrCode = Nothing
                     If Not rsSrc.Item("InstrumentCode") Is DBNull.Value Then
                         strInstrCode = rsSrc.Item("InstrumentCode") & ""
                         ' An unknown code gives 0 here. The instrument is created further down,
@@ -315,11 +318,13 @@ Partial Public Class frmMain
 
                     'NEW - INSERT 1 DOCUMENT AT A TIME
                     Try
-                        ' A failed insert is logged and the loop continues. The ID lookup, event
-                        ' log and book/page steps below still run for this document number.
+                        ' A failed insert is logged and the rest of the document is skipped, so no
+                        ' event log or book/page link is stored against another document's ID.
                         DataController.Documents.StoreDocument(docDto)
                     Catch ex As Exception
                         WriteLogEntry("Exception occurred writing document " & strDocNumber & ": " & ex.Message)
+                        strLastDocNumber = strDocNumber
+                        Continue Do
                     Finally
                         mLogWriter.Flush()
                     End Try
@@ -377,8 +382,9 @@ Partial Public Class frmMain
                     'now import the document - book & page association
                     lngInstID = GetInstIDByCode(conDest, strInstrCode)
                     ' An instrument code that is still unknown is added, with the code used as
-                    ' both name and code. It is then looked up again to get its generated ID.
-                    If lngInstID = 0 Then
+                    ' both name and code. It is then looked up again to get its generated ID. A
+                    ' document without a code is linked to no instrument.
+                    If lngInstID = 0 AndAlso strInstrCode IsNot Nothing Then
                         'new instrument code
                         Dim instToStore As New List(Of Instrument)
                         Dim newInst As New Instrument
@@ -472,7 +478,7 @@ Partial Public Class frmMain
                 dirtyFields.Add(dfa1)
 
                 'Code field
-                instrumentCode = Trim$(rsSrc.Item("InstrumentCode")) & String.Empty
+                instrumentCode = Trim$(rsSrc.Item("InstrumentCode") & String.Empty)
                 dfa1 = New DirtyFieldData
                 dfa1.DataType = ConvertedDataType.String
                 dfa1.FieldName = "InstrumentCode"

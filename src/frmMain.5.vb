@@ -106,10 +106,10 @@ Partial Public Class frmMain
                         listDirtyFields.Add(clDirty)
                     End If
 
-                    ' A local declared inside a loop without an initializer keeps its value
-                    ' between iterations. When Initials is null, this still holds the previous
-                    ' document's user, and that user is written to the "Created" log entry below.
-                    Dim intUserID As Integer
+                    ' A local declared inside a loop keeps its value between iterations unless
+                    ' it has an initializer, so a null Initials gives no user rather than the
+                    ' previous document's.
+                    Dim intUserID As Integer = 0
                     Dim strInitials As String
 
                     If Not rdrSrc("Initials") Is System.Convert.DBNull Then
@@ -178,9 +178,9 @@ Partial Public Class frmMain
 
                     listDirtyFields.Add(clDirty)
 
-                    ' Like intUserID, this keeps the previous document's code when InstrumentCode
-                    ' is null, because it has no initializer.
-                    Dim strInstCode As String
+                    ' Like intUserID, this is reset for each document, so a null InstrumentCode
+                    ' gives no instrument rather than the previous document's.
+                    Dim strInstCode As String = Nothing
                     Dim intInstID As Integer
 
                     If Not rdrSrc("InstrumentCode") Is System.Convert.DBNull Then
@@ -243,10 +243,13 @@ Partial Public Class frmMain
                     clDoc.ReleasedBy = String.Empty
                     clDoc.ReceiptID = 0
 
+                    ' A failed insert is logged and the rest of the document is skipped.
                     Try
                         ConversionStorage.DataController.Documents.StoreDocument(clDoc)
                     Catch ex As Exception
                         WriteLogEntry("Exception occurred writing document " & strDocNumber & ": " & ex.Message)
+                        strPrevDocNumber = strDocNumber
+                        Continue While
                     Finally
                         mLogWriter.Flush()
                     End Try
@@ -302,10 +305,11 @@ Partial Public Class frmMain
 
                     ' The instrument is looked up again after the document is stored. If the code
                     ' is unknown, an instrument is created using the code as both name and code,
-                    ' and its ID is read back before linking.
+                    ' and its ID is read back before linking. A document without a code is linked
+                    ' to no instrument.
                     intInstID = GetInstIDByCode(conDest, strInstCode)
 
-                    If intInstID = 0 Then
+                    If intInstID = 0 AndAlso strInstCode IsNot Nothing Then
                         Dim listInstruments As New List(Of ConversionStorage.Domain.Instrument)
                         Dim clInstrument As New ConversionStorage.Domain.Instrument()
                         clInstrument.Code = strInstCode
@@ -408,11 +412,12 @@ Partial Public Class frmMain
             Dim strDebtorName As String = String.Empty
             Dim listDirtyFields As New List(Of DirtyFieldData)
 
+            ' intDocID is declared for the whole method, so it is cleared for a row with a null
+            ' ReceivingNumber, which then finds no document.
+            intDocID = 0
             If Not rdrSrc("ReceivingNumber") Is System.Convert.DBNull Then
                 strDocNumber = Trim$(rdrSrc("ReceivingNumber")) & String.Empty
 
-                ' intDocID is declared for the whole method, so a row with a null ReceivingNumber
-                ' reuses the previous row's document ID.
                 intDocID = GetDocID(conDest, strDocNumber, intDeptID)
 
                 Dim clDirty As New DirtyFieldData()
@@ -547,9 +552,9 @@ Partial Public Class frmMain
                     strCSZ = Microsoft.VisualBasic.Right(strSZ, (strSZ.Length - (strSZ.LastIndexOf(" ") + 1)))
                 End If
 
-                ' And binds tighter than Or, so any 5-character token counts as a ZIP. Only
-                ' 10-character tokens also need a numeric first five characters.
-                If strCSZ.Length = 5 Or strCSZ.Length = 10 And IsNumeric(Microsoft.VisualBasic.Left(strCSZ, 5)) Then
+                ' A 5- or 10-character token whose first five characters are numeric counts as a
+                ' ZIP.
+                If (strCSZ.Length = 5 Or strCSZ.Length = 10) And IsNumeric(Microsoft.VisualBasic.Left(strCSZ, 5)) Then
                     strZipcode = strCSZ
                 Else
                     strZipcode = String.Empty
@@ -571,6 +576,8 @@ Partial Public Class frmMain
                 ' Only a 2-character token becomes the state. Anything else is logged.
                 If String.IsNullOrEmpty(strState) And strCSZ.Length = 2 Then
                     strState = strCSZ.ToUpper
+                ElseIf Not String.IsNullOrEmpty(strState) Then
+                    ' The state was already taken from the last token.
                 ElseIf String.IsNullOrEmpty(strCSZ) Then
                     WriteLogEntry(strDocNumber & "> no correct state listing for debtor party address.")
                 Else
@@ -623,6 +630,8 @@ Partial Public Class frmMain
 
                 If String.IsNullOrEmpty(strState) And strCSZ.Length = 2 Then
                     strState = strCSZ.ToUpper
+                ElseIf Not String.IsNullOrEmpty(strState) Then
+                    ' The state was already taken from the last token.
                 ElseIf String.IsNullOrEmpty(strCSZ) Then
                     WriteLogEntry(strDocNumber & "> no correct state listing for debtor party address.")
                 Else

@@ -69,6 +69,8 @@ Partial Public Class frmMain
             Dim sn As String = String.Empty
             Dim colDirty As New List(Of DirtyFieldData)
 
+            ' A row with a null ReceivingNumber finds no document, not the previous row's.
+            DocID = 0
             If rsSrc.Item("ReceivingNumber") IsNot System.Convert.DBNull Then
                 strDocNumber = Trim(CStr(rsSrc.Item("ReceivingNumber"))) & String.Empty
                 DocID = modMain.GetDocID(conDest, strDocNumber, DeptID)
@@ -189,10 +191,9 @@ Partial Public Class frmMain
                     If vAddress2.Contains(" ") Then
                         vZip = Strings.Right(vAddress2, vAddress2.Length - (vAddress2.LastIndexOf(" ") + 1))
                     End If
-                    ' And binds tighter than Or, so any 5-character last word counts as a zip,
-                    ' while a 10-character one such as "62701-1234" also needs its first five
-                    ' characters to be numeric.
-                    If vZip.Length = 5 Or vZip.Length = 10 And IsNumeric(Strings.Left(vZip, 5)) Then
+                    ' A 5- or 10-character last word, such as "62701" or "62701-1234", counts as a
+                    ' zip when its first five characters are numeric.
+                    If (vZip.Length = 5 Or vZip.Length = 10) And IsNumeric(Strings.Left(vZip, 5)) Then
                         zipcode = vZip
                     Else
                         zipcode = String.Empty
@@ -209,6 +210,8 @@ Partial Public Class frmMain
                     End If
                     If String.IsNullOrEmpty(vState) And vZip.Length = 2 Then
                         vState = vZip.ToUpper
+                    ElseIf Not String.IsNullOrEmpty(vState) Then
+                        ' The state was already taken from the last word.
                     ElseIf String.IsNullOrEmpty(vZip) Then
                         WriteLogEntry(strDocNumber & "> no correct state listing for secured party address.")
                     Else
@@ -246,6 +249,8 @@ Partial Public Class frmMain
                     End If
                     If String.IsNullOrEmpty(vState) And vZip.Length = 2 Then
                         vState = vZip.ToUpper
+                    ElseIf Not String.IsNullOrEmpty(vState) Then
+                        ' The state was already taken from the last word.
                     ElseIf String.IsNullOrEmpty(vZip) Then
                         WriteLogEntry(strDocNumber & "> no correct state listing for secured party address.")
                     Else
@@ -330,8 +335,8 @@ Partial Public Class frmMain
         Dim strDeptName As String = cboDepartments.Text
         Dim DeptID As Integer = modMain.GetDepartmentID(conDest, strDeptName)
 
-        ' The starting receiving number limits only this first pass. The additional-collateral
-        ' query below always reads the whole table.
+        ' The starting receiving number limits both this pass and the additional-collateral
+        ' query below.
         Dim intReceivingNum As Integer = Val(txtReceiving.Text & String.Empty)
         Dim strRecNumWhere As String = String.Empty
         If intReceivingNum > 0 Then strRecNumWhere = " WHERE ReceivingNumber >= " & CStr(intReceivingNum)
@@ -430,7 +435,7 @@ Partial Public Class frmMain
         Dim vDesc As String
 
         ' additional collateral
-        strSQL = "SELECT * FROM UCACCPP_UCACCPP.TXT ORDER BY ReceivingNumber, SeqNumber"
+        strSQL = "SELECT * FROM UCACCPP_UCACCPP.TXT" & strRecNumWhere & " ORDER BY ReceivingNumber, SeqNumber"
         CmdSrc.CommandText = strSQL
         da.SelectCommand = CmdSrc
         da.Fill(dt)
@@ -469,9 +474,9 @@ Partial Public Class frmMain
             docID = modMain.GetDocID(conDest, vDocNumber, DeptID)
             If Not String.IsNullOrEmpty(vDesc) Then
                 vDesc = vDesc & Environment.NewLine
-                vDesc = vDesc & Trim(CStr(rsSrc.Item("Notes")))
+                vDesc = vDesc & Trim(rsSrc.Item("Notes") & String.Empty)
             Else
-                vDesc = vDesc & Trim(CStr(rsSrc.Item("Notes")))
+                vDesc = vDesc & Trim(rsSrc.Item("Notes") & String.Empty)
             End If
             ' Remembers the key that decides when the current group ends.
             vPrevRecNum = vDocNumber

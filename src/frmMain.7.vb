@@ -101,13 +101,14 @@ Partial Public Class frmMain
         dr.Close()
 
         ' UCC CHANGES - get data from ucamcpp
-        strSQL = "SELECT * FROM UCAMCPP_UCAMCPP.TXT"
+        strSQL = "SELECT * FROM UCAMCPP_UCAMCPP.TXT" & strWhere
         cmd.CommandText = strSQL
         dr = cmd.ExecuteReader
 
         While dr.Read
             ' set defaults
             strNotes = String.Empty
+            strReceivingNum = String.Empty
 
             ' get receiving number
             If Not IsDBNull(dr("ReceivingNumber")) Then

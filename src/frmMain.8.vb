@@ -59,6 +59,7 @@ Partial Public Class frmMain
             Else
                 strCode = String.Empty
             End If
+            strSubdivision = strCode
 
             lngSubdivisionID = modMain.GetSubID(conDest, strCode)
 

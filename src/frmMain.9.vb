@@ -93,7 +93,7 @@ Partial Public Class frmMain
         While reader.Read()
             ' Creates a grantor record for every line in the reader
             If (reader.Item("ReceivingNumber") IsNot System.Convert.DBNull) AndAlso (String.IsNullOrEmpty(docStart) _
-                Or reader.Item("ReceivingNumber") >= docStartNumVal) Then
+                Or Val(reader.Item("ReceivingNumber") & String.Empty) >= docStartNumVal) Then
                 ' This branch is reached only for rows with a receiving number at or above the
                 ' starting document number. When the starting document box is empty, every row
                 ' with a receiving number qualifies.
@@ -222,7 +222,7 @@ Partial Public Class frmMain
         While reader.Read()
             ' Creates a grantee record for every line in the reader
             If reader.Item("ReceivingNumber") IsNot System.Convert.DBNull AndAlso (String.IsNullOrEmpty(docStart) _
-                Or reader.Item("ReceivingNumber") >= docStartNumVal) Then
+                Or Val(reader.Item("ReceivingNumber") & String.Empty) >= docStartNumVal) Then
                 Dim dfdList As New List(Of DirtyFieldData)
 
                 If reader.Item("ReceivingNumber") IsNot System.Convert.DBNull Then
@@ -405,7 +405,7 @@ Partial Public Class frmMain
             UpdateStatus("Converting party addresses for doc " & docNumber, False)
 
             If partyID <> Nothing Then
-                If Not (address1 & address2 & city & state = "") And (Not (zip = "") Or Not (zip = "00000-0000")) Then
+                If Not (address1 & address2 & city & state = "") And (Not (zip = "") And Not (zip = "00000-0000")) Then
                     sql = "INSERT INTO PartyAddresses ([PartyID], [Address1], [Address2], [City], [State], [Zip]) VALUES (" & partyID & _
                           ", '" & SqlSafe(address1) & "', '" & SqlSafe(address2) & "', '" & SqlSafe(city) & "', '" & SqlSafe(state) & "', '" & SqlSafe(zip) & "')"
 
@@ -413,14 +413,11 @@ Partial Public Class frmMain
                     Try
                         cmdDest.ExecuteNonQuery()
                     Catch ex As Exception
-                        'Don't log it, because we probably already did within the party conversion
+                        WriteLogEntry(docNumber & "> exception occurred writing party address: " & ex.Message)
                     End Try
-                Else
-                    If partyID = Nothing Then
-                        WriteLogEntry("Document " & docNumber & " had no grantee in Document Pro.")
-                    End If
-
                 End If
+            Else
+                WriteLogEntry("Document " & docNumber & " had no grantee in Document Pro.")
             End If
         End While
         reader.Close()

@@ -200,151 +200,155 @@ Partial Public Class frmMain
         ' Controls stay disabled for the whole run because DoEvents in UpdateStatus still
         ' processes clicks. Otherwise a second Convert could start on top of this one.
         SetFormState(False)
-        ' Append mode creates log.txt if it is missing and keeps entries from earlier runs. The
-        ' folder itself must already exist.
-        mLogFile = New FileStream(strLogFolder & "log.txt", FileMode.Append)
-        mLogWriter = New StreamWriter(mLogFile)
-        WriteLogEntry("Begin conversion [" & Now().ToShortDateString & " " & Now().ToLongTimeString & "]")
+        Try
+            ' Append mode creates log.txt if it is missing and keeps entries from earlier runs. The
+            ' folder itself must already exist.
+            mLogFile = New FileStream(strLogFolder & "log.txt", FileMode.Append)
+            mLogWriter = New StreamWriter(mLogFile)
+            WriteLogEntry("Begin conversion [" & Now().ToShortDateString & " " & Now().ToLongTimeString & "]")
 
-        ' Open Connection
-        cn_SourceText.ConnectionString = TEXT_CONSTR & strSourceText
-        ' The text connection reads from the source data folder.
-        cn_SourceText.Open()
-        cn_Dest.ConnectionString = strDestSql
-        cn_Dest.Open()
+            ' Open Connection
+            cn_SourceText.ConnectionString = TEXT_CONSTR & strSourceText
+            ' The text connection reads from the source data folder.
+            cn_SourceText.Open()
+            cn_Dest.ConnectionString = strDestSql
+            cn_Dest.Open()
 
-        ' ConversionStorage receives the same server and database so it can open its own
-        ' connections.
-        ConversionStorage.DataController.CreateConnectionString(strSourceSql, strDest)
+            ' ConversionStorage receives the same server and database so it can open its own
+            ' connections.
+            ConversionStorage.DataController.CreateConnectionString(strSourceSql, strDest)
 
-        If chkInst.Checked Then
-            WriteLogEntry("Converting instruments...")
-            ConvertInstruments(cn_SourceText, cn_Dest)
-        End If
-        If chkSubdiv.Checked Then
-            WriteLogEntry("Converting subdivisions...")
-            ConvertCitiesAndSubs(cn_SourceText, cn_Dest)
-        End If
-        If chkCust.Checked Then
-            WriteLogEntry("Converting customers...")
-            ConvertCustomers(cn_SourceText, cn_Dest)
-        End If
-        If chkDocs.Checked Then
-            WriteLogEntry("Converting documents...")
-            'Only converts documents
-            ConvertDocs(cn_SourceText, cn_Dest)
+            If chkInst.Checked Then
+                WriteLogEntry("Converting instruments...")
+                ConvertInstruments(cn_SourceText, cn_Dest)
+            End If
+            If chkSubdiv.Checked Then
+                WriteLogEntry("Converting subdivisions...")
+                ConvertCitiesAndSubs(cn_SourceText, cn_Dest)
+            End If
+            If chkCust.Checked Then
+                WriteLogEntry("Converting customers...")
+                ConvertCustomers(cn_SourceText, cn_Dest)
+            End If
+            If chkDocs.Checked Then
+                WriteLogEntry("Converting documents...")
+                'Only converts documents
+                ConvertDocs(cn_SourceText, cn_Dest)
 
-        End If
-        ' From here on, each step is skipped once mWarning is set by an earlier step. Instruments,
-        ' subdivisions, customers, documents and assessor numbers run whether or not it is set.
-        If chkLegal.Checked AndAlso Not mWarning Then
-            WriteLogEntry("Converting legals...")
-            ConvertLegals(cn_SourceText, cn_Dest)
+            End If
+            ' From here on, each step is skipped once mWarning is set by an earlier step. Instruments,
+            ' subdivisions, customers, documents and assessor numbers run whether or not it is set.
+            If chkLegal.Checked AndAlso Not mWarning Then
+                WriteLogEntry("Converting legals...")
+                ConvertLegals(cn_SourceText, cn_Dest)
 
-        End If
-        If chkNames.Checked AndAlso Not mWarning Then
-            WriteLogEntry("Converting parties...")
-            ConvertParties(cn_SourceText, cn_Dest)
-        End If
-        If chkPartyAddress.Checked AndAlso Not mWarning Then
-            WriteLogEntry("Converting party adresses...")
-            ConvertPartyAddresses(cn_SourceText, cn_Dest)
-        End If
-        If chkRelated.Checked AndAlso Not mWarning Then
-            WriteLogEntry("Converting related docs...")
-            ConvertRelatedDocs(cn_SourceText, cn_Dest)
-        End If
-        ' This step is not gated on mWarning, unlike its neighbours.
-        If chkParcel.Checked Then
-            WriteLogEntry("Converting assessor numbers...")
-            ConvertAssessorNumbers(cn_SourceText, cn_Dest)
-        End If
-        If chkUccInst.Checked AndAlso Not mWarning Then
-            WriteLogEntry("Converting UCC instrument types...")
-            ConvertUCCInstruments(cn_SourceText, cn_Dest)
-        End If
-        If chkUccDocs.Checked AndAlso Not mWarning Then
-            WriteLogEntry("Converting UCC documents...")
-            ConvertUCCDocs(cn_SourceText, cn_Dest)
-        End If
-        If chkUCCDebtor.Checked AndAlso Not mWarning Then
-            WriteLogEntry("Converting Debtors...")
-            ConvertUCCDebtors(cn_SourceText, cn_Dest)
-        End If
-        If chkUCCSecured.Checked AndAlso Not mWarning Then
-            WriteLogEntry("Converting Secured Parties...")
-            ConvertUCCSecured(cn_SourceText, cn_Dest)
-        End If
-        If chkUccCollateral.Checked AndAlso Not mWarning Then
-            WriteLogEntry("Converting UCC Collateral...")
-            ConvertUccCollateral(cn_SourceText, cn_Dest)
-        End If
-        If chkUccConsideration.Checked AndAlso Not mWarning Then
-            WriteLogEntry("Converting UCC Consideration...")
-            ConvertUccConsideration(cn_SourceText, cn_Dest)
-        End If
-        If chkUccNotes.Checked AndAlso Not mWarning Then
-            WriteLogEntry("Converting UCC Notes...")
-            ConvertUCCDocNotes(cn_SourceText, cn_Dest)
-        End If
-        If chkReceipt.Checked AndAlso Not mWarning Then
-            WriteLogEntry("Converting receipt info...")
-            ' Receipts, images and the later image steps read nothing from the text source and
-            ' take only the destination connection.
-            ConvertReceipts(cn_Dest)
-        End If
-        If chkML.Checked AndAlso Not mWarning Then
-            WriteLogEntry("Converting marriage licenses...")
-            ConvertMarriageLicenses(cn_SourceText, cn_Dest)
-        End If
-        If chkImg.Checked AndAlso Not mWarning Then
-            WriteLogEntry("Converting images...")
-            ConvertImages(cn_Dest)
-        End If
+            End If
+            If chkNames.Checked AndAlso Not mWarning Then
+                WriteLogEntry("Converting parties...")
+                ConvertParties(cn_SourceText, cn_Dest)
+            End If
+            If chkPartyAddress.Checked AndAlso Not mWarning Then
+                WriteLogEntry("Converting party adresses...")
+                ConvertPartyAddresses(cn_SourceText, cn_Dest)
+            End If
+            If chkRelated.Checked AndAlso Not mWarning Then
+                WriteLogEntry("Converting related docs...")
+                ConvertRelatedDocs(cn_SourceText, cn_Dest)
+            End If
+            ' This step is not gated on mWarning, unlike its neighbours.
+            If chkParcel.Checked Then
+                WriteLogEntry("Converting assessor numbers...")
+                ConvertAssessorNumbers(cn_SourceText, cn_Dest)
+            End If
+            If chkUccInst.Checked AndAlso Not mWarning Then
+                WriteLogEntry("Converting UCC instrument types...")
+                ConvertUCCInstruments(cn_SourceText, cn_Dest)
+            End If
+            If chkUccDocs.Checked AndAlso Not mWarning Then
+                WriteLogEntry("Converting UCC documents...")
+                ConvertUCCDocs(cn_SourceText, cn_Dest)
+            End If
+            If chkUCCDebtor.Checked AndAlso Not mWarning Then
+                WriteLogEntry("Converting Debtors...")
+                ConvertUCCDebtors(cn_SourceText, cn_Dest)
+            End If
+            If chkUCCSecured.Checked AndAlso Not mWarning Then
+                WriteLogEntry("Converting Secured Parties...")
+                ConvertUCCSecured(cn_SourceText, cn_Dest)
+            End If
+            If chkUccCollateral.Checked AndAlso Not mWarning Then
+                WriteLogEntry("Converting UCC Collateral...")
+                ConvertUccCollateral(cn_SourceText, cn_Dest)
+            End If
+            If chkUccConsideration.Checked AndAlso Not mWarning Then
+                WriteLogEntry("Converting UCC Consideration...")
+                ConvertUccConsideration(cn_SourceText, cn_Dest)
+            End If
+            If chkUccNotes.Checked AndAlso Not mWarning Then
+                WriteLogEntry("Converting UCC Notes...")
+                ConvertUCCDocNotes(cn_SourceText, cn_Dest)
+            End If
+            If chkReceipt.Checked AndAlso Not mWarning Then
+                WriteLogEntry("Converting receipt info...")
+                ' Receipts, images and the later image steps read nothing from the text source and
+                ' take only the destination connection.
+                ConvertReceipts(cn_Dest)
+            End If
+            If chkML.Checked AndAlso Not mWarning Then
+                WriteLogEntry("Converting marriage licenses...")
+                ConvertMarriageLicenses(cn_SourceText, cn_Dest)
+            End If
+            If chkImg.Checked AndAlso Not mWarning Then
+                WriteLogEntry("Converting images...")
+                ConvertImages(cn_Dest)
+            End If
 
-        If chkMLImages.Checked AndAlso Not mWarning Then
-            WriteLogEntry("Converting marriage license images...")
-            ConvertMarriageLicenseImages(cn_Dest)
-        End If
+            If chkMLImages.Checked AndAlso Not mWarning Then
+                WriteLogEntry("Converting marriage license images...")
+                ConvertMarriageLicenseImages(cn_Dest)
+            End If
 
-        If chkMLImagesAlt.Checked AndAlso Not mWarning Then
-            WriteLogEntry("Converting marriage license images...")
-            ConvertMarriageLicenseImagesAlt(cn_Dest)
-        End If
+            If chkMLImagesAlt.Checked AndAlso Not mWarning Then
+                WriteLogEntry("Converting marriage license images...")
+                ConvertMarriageLicenseImagesAlt(cn_Dest)
+            End If
 
-        If chkMil.Checked AndAlso Not mWarning Then
-            WriteLogEntry("Converting military discharge images...")
-            ConvertMilitaryDischarge(cn_Dest)
-        End If
+            If chkMil.Checked AndAlso Not mWarning Then
+                WriteLogEntry("Converting military discharge images...")
+                ConvertMilitaryDischarge(cn_Dest)
+            End If
 
-        If chkBar.Checked AndAlso Not mWarning Then
-            WriteLogEntry("Converting RECORDBAR images...")
-            ConvertBar(cn_Dest)
-        End If
+            If chkBar.Checked AndAlso Not mWarning Then
+                WriteLogEntry("Converting RECORDBAR images...")
+                ConvertBar(cn_Dest)
+            End If
 
-        If chkMan.Checked AndAlso Not mWarning Then
-            WriteLogEntry("Converting RECORDMAN images...")
-            ConvertMan(cn_Dest)
-        End If
+            If chkMan.Checked AndAlso Not mWarning Then
+                WriteLogEntry("Converting RECORDMAN images...")
+                ConvertMan(cn_Dest)
+            End If
 
-        ' The two trailing blank lines separate this run from the next one in the appended log.
-        WriteLogEntry("End conversion [" & Now().ToShortDateString & " " & Now().ToLongTimeString & "]" & System.Environment.NewLine & System.Environment.NewLine)
-        mLogWriter.Flush()
-        ' Closing the writer also closes mLogFile, which is what stops WriteLogEntry from writing
-        ' afterwards.
-        mLogWriter.Close()
+            ' The two trailing blank lines separate this run from the next one in the appended log.
+            WriteLogEntry("End conversion [" & Now().ToShortDateString & " " & Now().ToLongTimeString & "]" & System.Environment.NewLine & System.Environment.NewLine)
+            mLogWriter.Flush()
 
-        ' Force makes sure the final status is shown even if the last update was less than a
-        ' second ago.
-        UpdateStatus("Conversion complete!", True)
-        Me.Cursor = Cursors.Default
-        SetFormState(True)
+            ' Force makes sure the final status is shown even if the last update was less than a
+            ' second ago.
+            UpdateStatus("Conversion complete!", True)
+        Finally
+            ' Whether or not a step failed, the log is closed and the form is usable again.
+            ' Closing the writer also closes mLogFile, which is what stops WriteLogEntry from
+            ' writing afterwards.
+            If mLogWriter IsNot Nothing Then mLogWriter.Close()
+            Me.Cursor = Cursors.Default
+            SetFormState(True)
 
-        ' The connections are closed only after every selected step has finished.
-        cn_SourceText.Close()
-        cn_SourceText.Dispose()
-        cn_Dest.Close()
-        cn_Dest.Dispose()
+            ' The connections are closed only after every selected step has finished or failed.
+            cn_SourceText.Close()
+            cn_SourceText.Dispose()
+            cn_Dest.Close()
+            cn_Dest.Dispose()
+        End Try
     End Sub
 
 End Class

@@ -25,16 +25,22 @@ Public Class ImageStepTests
             Dim batch As String = Directory.CreateDirectory(Path.Combine(w.Folder("img"), "batch1")).FullName
             File.WriteAllLines(Path.Combine(batch, "IDX.000"), {
                 "a,b,000123,d,12,f,10,h,i,j,k,l,m,n,o,p,20140305,B.TIF",
-                "a,b,000123,d,12,f,10,h,i,j,k,l,m,n,o,p,20140305,A.TIF"})
-            File.WriteAllText(Path.Combine(batch, "A.TIF"), "A")
-            File.WriteAllText(Path.Combine(batch, "B.TIF"), "B")
+                "a,b,000123,d,12,f,10,h,i,j,k,l,m,n,o,p,20140305,A.TIF",
+                "a,b,000123,d,12,f,10,h,i,j,k,l,m,n,o,p,,D.TIF",
+                "a,b,000045,d,12,f,10,h,i,j,k,l,m,n,o,p,20140305,C.TIF"})
+            For Each name In {"A", "B", "C", "D"}
+                File.WriteAllText(Path.Combine(batch, name & ".TIF"), name)
+            Next
 
+            w.Form.txtReceiving.Text = "100"
             w.Convert(w.Form.chkImg)
 
             Assert.Equal({"123-0001.tif", "123-0002.tif"}, Filed(w, "2014/Mar/05"))
+            Assert.Equal({"123-0003.tif"}, Filed(w, "1900/Jan/01"))
             Assert.Equal("A", File.ReadAllText(Path.Combine(w.Folder("res"), "Images/Recorder/2014/Mar/05/123-0001.tif")))
-            Assert.Equal({"1|Recorder\2014\Mar\05|123-0001.tif|1", "1|Recorder\2014\Mar\05|123-0002.tif|2"},
+            Assert.Equal({"1|Recorder\2014\Mar\05|123-0001.tif|1", "1|Recorder\2014\Mar\05|123-0002.tif|2", "1|Recorder\1900\Jan\01|123-0003.tif|3"},
                          w.Rows("SELECT DocID, RelativePath, FileName, PageNumber FROM Images"))
+            Assert.True(File.Exists(Path.Combine(batch, "C.TIF")))
         End Using
     End Sub
 
@@ -44,16 +50,17 @@ Public Class ImageStepTests
             Page(Path.Combine(w.Root, "p1.tif"))
             Page(Path.Combine(w.Root, "p2.tif"))
             Process.Start("tiffcp", String.Join(" ", {"p1.tif", "p2.tif", Path.Combine(w.Folder("img"), "ML777.TIF")}.Select(Function(f) Path.Combine(w.Root, f)))).WaitForExit()
-            File.WriteAllLines(Path.Combine(w.Folder("img"), "EXPOBJSPY.TXT"), {"ReceivingNumber,FileName", "000777,scans/ML777.TIF"})
+            Page(Path.Combine(w.Folder("img"), "ML777B.TIF"))
+            File.WriteAllLines(Path.Combine(w.Folder("img"), "EXPOBJSPY.TXT"), {"ReceivingNumber,FileName", "000777,scans/ML777B.TIF", "000777,scans/ML777.TIF"})
 
             w.Convert(w.Form.chkMLImages)
 
-            Assert.Equal({"777-0001.tif", "777-0002.tif"}, Filed(w, "1900/Jan/01"))
+            Assert.Equal({"777-0001.tif", "777-0002.tif", "777-0003.tif"}, Filed(w, "1900/Jan/01"))
             Using split As Image = Image.FromStream(New MemoryStream(File.ReadAllBytes(Path.Combine(w.Folder("res"), "Images/Recorder/1900/Jan/01/777-0002.tif"))))
                 Assert.Equal(1, split.GetFrameCount(FrameDimension.Page))
             End Using
             Assert.Equal({"777|2"}, w.Rows("SELECT DocNumber, Pages FROM Documents"))
-            Assert.Equal({"1|777-0001.tif|1", "1|777-0002.tif|2"}, w.Rows("SELECT DocID, FileName, PageNumber FROM Images"))
+            Assert.Equal({"1|777-0001.tif|1", "1|777-0002.tif|2", "1|777-0003.tif|3"}, w.Rows("SELECT DocID, FileName, PageNumber FROM Images"))
             Assert.Equal({"Converted", "Created"}, w.Rows("SELECT Title FROM EventLog"))
         End Using
     End Sub

@@ -38,6 +38,39 @@ Public Class RuleTests
             Assert.Equal({"|01/01/1900 00:00:00"}, w.Rows("SELECT DocumentDate, RecordDateTime FROM Documents"))
             Assert.Contains("100> Invalid document date", w.Log)
             Assert.Contains("100> Invalid record date", w.Log)
+            Dim noRecordDate As New List(Of DirtyFieldData) From {New DirtyFieldData With {.FieldName = "RecordDate"}}
+            Assert.Equal(DateValue("1/1/1900"), DocumentTextCleaner.Clean(noRecordDate).RecordDateTime.Value)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ADocumentThatCannotBeStoredGetsNoEventsOrBookPage()
+        Using w As New Workspace
+            w.Execute("CREATE UNIQUE INDEX OneNumber ON Documents (DocNumber, DepartmentID)")
+            w.Execute("INSERT INTO Documents (DocNumber, DepartmentID, ReceiptID) VALUES ('124', 1, 0)")
+            w.Source("CCCCBOREP_CCBOREP.TXT",
+                     "ReceivingNumber,InstrumentDate-ISO,FilingDate-ISO,User,InstrumentCode,Consideration,Comments,NumberofWitnesses,FromBookNumber,FromPageNumber,ToPageNumber",
+                     "124,2010-03-01,2010-03-04,JDOE,WD,,,,12,10,")
+
+            w.Convert(w.Form.chkDocs)
+
+            Assert.Contains("Exception occurred writing document 124", w.Log)
+            Assert.Empty(w.Rows("SELECT * FROM EventLog"))
+            Assert.Empty(w.Rows("SELECT * FROM DocInstruments"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UccNotesStartAtTheReceivingNumberInBothPasses()
+        Using w As New Workspace
+            w.Execute("INSERT INTO Documents (DocNumber, DepartmentID, ReceiptID, FileNumber, Consideration, UCCDesc) VALUES ('400', 1, 0, '', 0, ''), ('500', 1, 0, '', 0, '')")
+            w.Source("UCALCPP_UCALCPP.TXT", "ReceivingNumber,Comment", "400,OLD FILE", "500,SEE FILE")
+            w.Source("UCAMCPP_UCAMCPP.TXT", "ReceivingNumber,LienSerialNumber,LienAmount,CertificateDate", "400,L1,100,2011-01-01", "500,L2,900,2012-06-01")
+
+            w.Form.txtReceiving.Text = "500"
+            w.Convert(w.Form.chkUccNotes)
+
+            Assert.Equal({"400|||0|", "500|SEE FILE|L2|900|2012-06-01"}, w.Rows("SELECT DocNumber, Notes, FileNumber, Consideration, UCCDesc FROM Documents"))
         End Using
     End Sub
 

@@ -40,16 +40,17 @@ Public Class TextStepTests
             w.Source("CCCCBOREP_CCBOREP.TXT",
                      "ReceivingNumber,InstrumentDate-ISO,FilingDate-ISO,User,InstrumentCode,Consideration,Comments,NumberofWitnesses,FromBookNumber,FromPageNumber,ToPageNumber",
                      "000123,2010-03-01,2010-03-04 14:15:00,JDOE,WD,1500.50,NICE HOUSE,2,12,10,12",
-                     "000123,2010-03-01,2010-03-04 14:15:00,JDOE,WD,1500.50,SECOND ROW,,12,10,12")
+                     "000123,2010-03-01,2010-03-04 14:15:00,JDOE,WD,1500.50,SECOND ROW,,12,10,12",
+                     "000124,2010-03-02,2010-03-05,JDOE,,,,,7,,")
 
             w.Convert(w.Form.chkDocs)
 
-            Assert.Equal({"1|123|1|3|03/01/2010 00:00:00|03/04/2010 00:00:00|NICE HOUSE" & NL & "NUMBER OF WITNESSES: 2|1500.5|1|1|0"},
+            Assert.Equal({"1|123|1|3|03/01/2010 00:00:00|03/04/2010 00:00:00|NICE HOUSE" & NL & "NUMBER OF WITNESSES: 2|1500.5|1|1|0", "2|124|1|1|03/02/2010 00:00:00|03/05/2010 00:00:00|||1|1|0"},
                          w.Rows("SELECT DocID, DocNumber, DepartmentID, Pages, DocumentDate, RecordDateTime, Notes, Consideration, CreatorID, PrintReturnLabel, eRecorded FROM Documents"))
             Assert.Equal({"JDOE||1|1"}, w.Rows("SELECT UserName, FullName, Active, CashDrawerID FROM Users"))
             Assert.Equal({"WD|WD"}, w.Rows("SELECT Name, Code FROM Instruments"))
-            Assert.Equal({"1|1|12|10|1"}, w.Rows("SELECT DocID, InstrumentID, Book, Page, IsPrimary FROM DocInstruments"))
-            Assert.Equal({"Converted|1|2|1", "Created|1|2|1"}, w.Rows("SELECT Title, UserID, ItemType, ItemID FROM EventLog"))
+            Assert.Equal({"1|1|12|10|1", "2|0|7||1"}, w.Rows("SELECT DocID, InstrumentID, Book, Page, IsPrimary FROM DocInstruments"))
+            Assert.Equal({"Converted|1|2|1", "Created|1|2|1", "Converted|1|2|2", "Created|1|2|2"}, w.Rows("SELECT Title, UserID, ItemType, ItemID FROM EventLog"))
             Assert.Contains("123> Instrument not found. Added new instrument using code WD", w.Log)
         End Using
     End Sub
@@ -128,25 +129,26 @@ Public Class TextStepTests
     <Fact>
     Public Sub UccInstrumentsAddEachNameOnce()
         Using w As New Workspace
-            w.Source("UCAFREP_UCAFREP.TXT", "InstrumentCode,InstrumentDescription", "FS,FINANCING STATEMENT", "FS2,FINANCING STATEMENT", "AM,AMENDMENT")
+            w.Source("UCAFREP_UCAFREP.TXT", "InstrumentCode,InstrumentDescription", "FS,FINANCING STATEMENT", "FS2,FINANCING STATEMENT", "AM,AMENDMENT", ",CONTINUATION")
 
             w.Convert(w.Form.chkUccInst)
 
-            Assert.Equal({"FINANCING STATEMENT|FS", "AMENDMENT|AM"}, w.Rows("SELECT Name, Code FROM Instruments"))
+            Assert.Equal({"FINANCING STATEMENT|FS", "AMENDMENT|AM", "CONTINUATION|"}, w.Rows("SELECT Name, Code FROM Instruments"))
         End Using
     End Sub
 
     <Fact>
     Public Sub UccDocumentsBecomeDocumentsWithFileNumberUserAndInstrument()
         Using w As New Workspace
-            w.Source("UCABCPP_UCABCPP.TXT", "ReceivingNumber,ReceiptDate,Initials,UCCNumber,InstrumentCode", "500,2012-06-01,ABC,U-77,FS", "500,2012-06-01,ABC,U-77,FS")
+            w.Source("UCABCPP_UCABCPP.TXT", "ReceivingNumber,ReceiptDate,Initials,UCCNumber,InstrumentCode", "500,2012-06-01,ABC,U-77,FS", "500,2012-06-01,ABC,U-77,FS", "501,2012-06-02,ABC,,")
 
             w.Convert(w.Form.chkUccDocs)
 
-            Assert.Equal({"500|1|1|06/01/2012 00:00:00|U-77|0|1"}, w.Rows("SELECT DocNumber, DepartmentID, Pages, RecordDateTime, FileNumber, Consideration, CreatorID FROM Documents"))
+            Assert.Equal({"500|1|1|06/01/2012 00:00:00|U-77|0|1", "501|1|1|06/02/2012 00:00:00||0|1"}, w.Rows("SELECT DocNumber, DepartmentID, Pages, RecordDateTime, FileNumber, Consideration, CreatorID FROM Documents"))
             Assert.Equal({"ABC"}, w.Rows("SELECT UserName FROM Users"))
-            Assert.Equal({"1|1"}, w.Rows("SELECT DocID, InstrumentID FROM DocInstruments"))
-            Assert.Equal({"Converted|1|2", "Created|1|2"}, w.Rows("SELECT Title, UserID, ItemType FROM EventLog"))
+            Assert.Equal({"FS"}, w.Rows("SELECT Code FROM Instruments"))
+            Assert.Equal({"1|1", "2|0"}, w.Rows("SELECT DocID, InstrumentID FROM DocInstruments"))
+            Assert.Equal({"Converted|1|2", "Created|1|2", "Converted|1|2", "Created|1|2"}, w.Rows("SELECT Title, UserID, ItemType FROM EventLog"))
         End Using
     End Sub
 
@@ -154,12 +156,12 @@ Public Class TextStepTests
     Public Sub UccDebtorsGetTheirAddressParsedFromTheLastLine()
         Using w As New Workspace
             w.Execute("INSERT INTO Documents (DocNumber, DepartmentID, ReceiptID) VALUES ('500', 1, 0)")
-            w.Source("UCAECPP_UCAECPP.TXT", "ReceivingNumber,SeqNumber,DebtorName,Address1,Address2,Address3,ZipCode", "500,1,ACME FARMS,RR 1,""SPRINGFIELD, IL 62701"",,")
+            w.Source("UCAECPP_UCAECPP.TXT", "ReceivingNumber,SeqNumber,DebtorName,Address1,Address2,Address3,ZipCode", "500,1,ACME FARMS,RR 1,""SPRINGFIELD, IL 62701"",,", "500,2,SALEM FARMS,RR 2,SALEM TEXAS,,")
 
             w.Convert(w.Form.chkUCCDebtor)
 
-            Assert.Equal({"1|1|ACME FARMS|2|1"}, w.Rows("SELECT PartyID, DocID, PartyName, PartyType, SortOrder FROM Parties"))
-            Assert.Equal({"1|RR 1|SPRINGFIELD, IL 62701|SPRINGFIELD|IL|62701"}, w.Rows("SELECT PartyID, Address1, Address2, City, State, Zip FROM PartyAddresses"))
+            Assert.Equal({"1|1|ACME FARMS|2|1", "2|1|SALEM FARMS|2|2"}, w.Rows("SELECT PartyID, DocID, PartyName, PartyType, SortOrder FROM Parties"))
+            Assert.Equal({"1|RR 1|SPRINGFIELD, IL 62701|SPRINGFIELD|IL|62701", "2|RR 2|SALEM TEXAS|SALEM|TEXAS|"}, w.Rows("SELECT PartyID, Address1, Address2, City, State, Zip FROM PartyAddresses"))
         End Using
     End Sub
 
@@ -168,12 +170,12 @@ Public Class TextStepTests
         Using w As New Workspace
             w.Execute("INSERT INTO Documents (DocNumber, DepartmentID, ReceiptID) VALUES ('500', 1, 0)")
             w.Execute("INSERT INTO ZipCodes (Zip, City, State) VALUES ('62701', 'SPRINGFIELD', 'IL')")
-            w.Source("UCADCPP_UCADCPP.TXT", "ReceivingNumber,SeqNumber,SecuredPartyName,Address1,Address2,Address3,ZipCode", "500,1,FIRST BANK,PO BOX 9,SPRINGFIELD,,62701")
+            w.Source("UCADCPP_UCADCPP.TXT", "ReceivingNumber,SeqNumber,SecuredPartyName,Address1,Address2,Address3,ZipCode", "500,1,FIRST BANK,PO BOX 9,SPRINGFIELD,,62701", "500,2,TEXAS BANK,1 MAIN ST,SPRINGFIELD TEXAS,,")
 
             w.Convert(w.Form.chkUCCSecured)
 
-            Assert.Equal({"1|FIRST BANK|1|1"}, w.Rows("SELECT DocID, PartyName, PartyType, SortOrder FROM Parties"))
-            Assert.Equal({"1|PO BOX 9|SPRINGFIELD|SPRINGFIELD|IL|62701"}, w.Rows("SELECT PartyID, Address1, Address2, City, State, Zip FROM PartyAddresses"))
+            Assert.Equal({"1|FIRST BANK|1|1", "1|TEXAS BANK|1|2"}, w.Rows("SELECT DocID, PartyName, PartyType, SortOrder FROM Parties"))
+            Assert.Equal({"1|PO BOX 9|SPRINGFIELD|SPRINGFIELD|IL|62701", "2|1 MAIN ST|SPRINGFIELD TEXAS|SPRINGFIELD|TEXAS|"}, w.Rows("SELECT PartyID, Address1, Address2, City, State, Zip FROM PartyAddresses"))
         End Using
     End Sub
 
@@ -182,7 +184,7 @@ Public Class TextStepTests
         Using w As New Workspace
             w.Execute("INSERT INTO Documents (DocNumber, DepartmentID, ReceiptID) VALUES ('500', 1, 0), ('501', 1, 0)")
             w.Source("UCAICPP_UCAICPP.TXT", "ReceivingNumber,VehicleYear,VehicleMake,VIN,VehicleModel", "500,1999,FORD,1FT123,F150")
-            w.Source("UCACCPP_UCACCPP.TXT", "ReceivingNumber,SeqNumber,Notes", "500,2,BARN", "500,1,TRACTOR", "501,1,CROPS")
+            w.Source("UCACCPP_UCACCPP.TXT", "ReceivingNumber,SeqNumber,Notes", "500,2,BARN", "500,1,TRACTOR", "501,1,CROPS", "502,1,")
 
             w.Convert(w.Form.chkUccCollateral)
 
@@ -208,7 +210,7 @@ Public Class TextStepTests
         Using w As New Workspace
             w.Execute("INSERT INTO Documents (DocNumber, DepartmentID, ReceiptID, Notes, FileNumber, Consideration, UCCDesc) VALUES ('500', 1, 0, 'OLD', 'L1', 0, '')")
             w.Source("UCALCPP_UCALCPP.TXT", "ReceivingNumber,Comment", "500,SEE FILE")
-            w.Source("UCAMCPP_UCAMCPP.TXT", "ReceivingNumber,LienSerialNumber,LienAmount,CertificateDate", "500,L2,900,2012-06-01")
+            w.Source("UCAMCPP_UCAMCPP.TXT", "ReceivingNumber,LienSerialNumber,LienAmount,CertificateDate", "500,L2,900,2012-06-01", ",L3,50,2013-01-01")
 
             w.Convert(w.Form.chkUccNotes)
 
@@ -235,9 +237,9 @@ Public Class TextStepTests
     Public Sub MarriageLicensesBecomeDocumentsWithGroomAndBride()
         Using w As New Workspace
             w.Execute("INSERT INTO Documents (DocNumber, DepartmentID, ReceiptID) VALUES ('ML1', 1, 0)")
-            w.Source("MARRIAGELIC.TXT", "DocNumber,RecordingDate,DocDate,GroomName,BrideName,Comments,NumPages,GroomDivorcedDate",
-                     "ML1,2015-05-01 10:00:00,2015-04-30,OLD GROOM,OLD BRIDE,,,",
-                     "ML2,2015-05-02 11:30:00,2015-05-01,JOHN DOE,JANE ROE,CHAPEL,2,SOMETIME")
+            w.Source("MARRIAGELIC.TXT", "DocNumber,RecordingDate,DocDate,GroomName,BrideName,Comments,NumPages,GroomDivorcedDate,GroomDateOfBirth,BrideDateOfBirth",
+                     "ML1,SOMEDAY,2015-04-30,OLD GROOM,OLD BRIDE,,,,,",
+                     "ML2,2015-05-02 11:30:00,2015-05-01,JOHN DOE,JANE ROE,CHAPEL,2,SOMETIME,UNKNOWN,UNKNOWN")
 
             w.Convert(w.Form.chkML)
 

@@ -62,6 +62,21 @@ Public Class WindowTests
     End Sub
 
     <Fact>
+    Public Sub AFailingStepStillClosesTheLogAndFreesTheWindow()
+        Using w As New Workspace
+            w.Form.chkInst.Checked = True
+
+            Assert.Throws(Of FileNotFoundException)(Sub() w.Form.Convert())
+
+            Assert.True(w.Form.btnConvert.Enabled)
+            Assert.Equal(Cursors.Default, w.Form.Cursor)
+            Using log As New FileStream(Path.Combine(w.Folder("log"), "log.txt"), FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+                Assert.Contains("Begin conversion", New StreamReader(log).ReadToEnd())
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub NoDepartmentWarnsAndStopsTheLaterSteps()
         Using w As New Workspace
             w.Form.cboDepartments.SelectedIndex = 0
