@@ -83,11 +83,11 @@ Partial Public Class frmMain
         nDeptID = GetDepartmentID(conDest, DepartmentName)
 
         'Check for a starting receiving number
-        Dim nStartRecNuB As Integer = Val(Me.txtReceiving.Text & String.Empty)
+        Dim nStartRecNum As Integer = Val(Me.txtReceiving.Text & String.Empty)
         Dim strAdd As String = String.Empty
 
-        If nStartRecNuB > 0 Then
-            strAdd = " WHERE ReceivingNumber >= '" & nStartRecNuB & "'"
+        If nStartRecNum > 0 Then
+            strAdd = " WHERE ReceivingNumber >= '" & nStartRecNum & "'"
         End If
 
         'Loop through the selected records and find the associated image.
@@ -373,7 +373,7 @@ Partial Public Class frmMain
                 'Check for a starting receiving number
                 ' DocNumber is declared Text in Schema.ini, so rows below the start are skipped by
                 ' their numeric value in the loop below, not compared as text in the query.
-                Dim nStartRecNuB As Integer = Val(Me.txtReceiving.Text & String.Empty)
+                Dim nStartRecNum As Integer = Val(Me.txtReceiving.Text & String.Empty)
 
                 ' The table is reused for each index file. Clear drops the rows and keeps the
                 ' columns.
@@ -386,10 +386,10 @@ Partial Public Class frmMain
                 daText.SelectCommand = cmdText
                 daText.Fill(dtText)
 
-                Dim strPreviousDocNuB As String
+                Dim strPreviousDocNum As String
                 Dim nDocID, nCount As Integer
                 For Each row As Object In dtText.Rows
-                    If Val(row("DocNumber") & String.Empty) < nStartRecNuB Then Continue For
+                    If Val(row("DocNumber") & String.Empty) < nStartRecNum Then Continue For
                     'Build the file path and name.
                     Dim strFileName2 As String = CStr(row("FileName"))
 
@@ -399,7 +399,7 @@ Partial Public Class frmMain
                     Else
                         strDocNumber = row("DocNumber")
                     End If
-                    If strDocNumber <> strPreviousDocNuB Then
+                    If strDocNumber <> strPreviousDocNum Then
                         nCount = 0
                     End If
                     'Check for existing doc
@@ -447,7 +447,7 @@ Partial Public Class frmMain
                             Exit For
                         End If
                     Next
-                    strPreviousDocNuB = strDocNumber
+                    strPreviousDocNum = strDocNumber
                 Next
             Next
             cmdText.Dispose()

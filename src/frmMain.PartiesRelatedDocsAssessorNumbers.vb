@@ -165,7 +165,7 @@ Partial Public Class frmMain
 
                 ' The raw name, sort order and type go through the cleaner as field entries. The
                 ' Party built below takes its values from the result, not from the locals.
-                Dim cp As CleanedUpParty = PartyTextCleaner.Clean(dfdList)
+                Dim cleanedParty As CleanedUpParty = PartyTextCleaner.Clean(dfdList)
 
 
                 newParty = New Party
@@ -177,11 +177,11 @@ Partial Public Class frmMain
                 ' Sets the document ID from the destination database for use in the PartyDef record
                 newParty.DocumentID = docID
                 ' Sets the grantor from the source database for use in the PartyDef record
-                newParty.PartyName = cp.PartyName
+                newParty.PartyName = cleanedParty.PartyName
                 ' Sets the party type to a Grantor (1) for use in the PartyDef record
-                newParty.PartyType = cp.PartyType
+                newParty.PartyType = cleanedParty.PartyType
                 ' Sets the sort order for use in the PartyDef record
-                newParty.SortOrder = cp.SortOrder
+                newParty.SortOrder = cleanedParty.SortOrder
 
                 ' Places the grantor into an array
                 grantorArray.Add(newParty)
@@ -281,7 +281,7 @@ Partial Public Class frmMain
                 dfd.SingleValue = 2
                 dfdList.Add(dfd)
 
-                Dim cp As CleanedUpParty = PartyTextCleaner.Clean(dfdList)
+                Dim cleanedParty As CleanedUpParty = PartyTextCleaner.Clean(dfdList)
 
                 newParty = New Party
 
@@ -292,11 +292,11 @@ Partial Public Class frmMain
                 ' Sets the document ID from the destination database for use in the PartyDef record
                 newParty.DocumentID = docID
                 ' Sets the grantee from the source database for use in the PartyDef record
-                newParty.PartyName = cp.PartyName
+                newParty.PartyName = cleanedParty.PartyName
                 ' Sets the party type to a Grantee (2) for use in the PartyDef record
-                newParty.PartyType = cp.PartyType
+                newParty.PartyType = cleanedParty.PartyType
                 ' Sets the sort order for use in the PartyDef record
-                newParty.SortOrder = cp.SortOrder
+                newParty.SortOrder = cleanedParty.SortOrder
 
                 ' Places the grantee into an array
                 grantorArray.Add(newParty)

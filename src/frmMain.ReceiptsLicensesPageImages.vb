@@ -249,25 +249,25 @@ Partial Public Class frmMain
         conText.ConnectionString = TEXT_CONSTR & sourcePath
         conText.Open()
         cmdText.Connection = conText
-        Dim nStartRecNuB As Integer = Val(Me.txtReceiving.Text & String.Empty)
+        Dim nStartRecNum As Integer = Val(Me.txtReceiving.Text & String.Empty)
         Dim strAdd As String = String.Empty
-        If nStartRecNuB > 0 Then
+        If nStartRecNum > 0 Then
             strAdd = " WHERE ReceivingNumber >= ?"
-            cmdText.Parameters.AddWithValue("ReceivingNumber", nStartRecNuB)
+            cmdText.Parameters.AddWithValue("ReceivingNumber", nStartRecNum)
         End If
         cmdText.CommandText = "SELECT * FROM " & indexFile & strAdd & " ORDER BY ReceivingNumber, FileName"
         daText.SelectCommand = cmdText
         daText.Fill(dtText)
 
-        Dim strPreviousDocNuB As String = String.Empty
+        Dim strPreviousDocNum As String = String.Empty
         Dim nPage As Integer
         For Each row As DataRow In dtText.Rows
             Dim strFileName As String = CStr(row("FileName"))
             strFileName = strFileName.Substring(strFileName.LastIndexOf("/") + 1)
             Dim strDocNumber As String = row("ReceivingNumber") & String.Empty
             If IsNumeric(strDocNumber) Then strDocNumber = Val(strDocNumber).ToString
-            If strDocNumber <> strPreviousDocNuB Then nPage = 0
-            strPreviousDocNuB = strDocNumber
+            If strDocNumber <> strPreviousDocNum Then nPage = 0
+            strPreviousDocNum = strDocNumber
             Me.UpdateStatus("Converting images for document " & strDocNumber, False)
 
             If Not File.Exists(sourcePath & strFileName) Then

@@ -66,7 +66,7 @@ Partial Public Class frmMain
             ' then write an associated address record to PartyAddr
 
             Dim strDocNumber As String = String.Empty
-            Dim sn As String = String.Empty
+            Dim securedPartyName As String = String.Empty
             Dim colDirty As New List(Of DirtyFieldData)
 
             ' A row with a null ReceivingNumber finds no document, not the previous row's.
@@ -83,15 +83,15 @@ Partial Public Class frmMain
             End If
 
             If rsSrc.Item("SecuredPartyName") IsNot System.Convert.DBNull Then
-                sn = Trim(CStr(rsSrc.Item("SecuredPartyName"))) & String.Empty
+                securedPartyName = Trim(CStr(rsSrc.Item("SecuredPartyName"))) & String.Empty
             Else
-                sn = String.Empty
+                securedPartyName = String.Empty
             End If
 
             Dim dirtyPartyName As New DirtyFieldData
             dirtyPartyName.DataType = ConvertedDataType.String
             dirtyPartyName.FieldName = "PartyName"
-            dirtyPartyName.SingleValue = sn
+            dirtyPartyName.SingleValue = securedPartyName
             colDirty.Add(dirtyPartyName)
 
             If rsSrc.Item("SeqNumber") IsNot System.Convert.DBNull Then
@@ -122,7 +122,7 @@ Partial Public Class frmMain
             securedParty.PartyType = cleaned.PartyType
             securedParty.SortOrder = cleaned.SortOrder
 
-            UpdateStatus("Converting Secured Party " + sn, False)
+            UpdateStatus("Converting Secured Party " + securedPartyName, False)
             ' DocID 0 means no document was found. The party is not stored, but the PartyID lookup
             ' still runs and then finds nothing.
             If DocID > 0 Then
@@ -405,11 +405,11 @@ Partial Public Class frmMain
                 End If
             End If
 
-            Dim nn As New DirtyFieldData
-            nn.DataType = ConvertedDataType.String
-            nn.FieldName = "Notes"
-            nn.SingleValue = vNotes
-            colDirty.Add(nn)
+            Dim dirtyNotes As New DirtyFieldData
+            dirtyNotes.DataType = ConvertedDataType.String
+            dirtyNotes.FieldName = "Notes"
+            dirtyNotes.SingleValue = vNotes
+            colDirty.Add(dirtyNotes)
 
             cleaned = CollateralTextCleaner.Clean(colDirty)
 
