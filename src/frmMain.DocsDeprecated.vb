@@ -51,7 +51,7 @@ Partial Public Class frmMain
         Dim sCustom As String
         Dim sRecordDate As String
         Dim sRecordTime As String
-        Dim sTransType As String
+        Dim sDeptName As String
         Dim sDocNumber As String
         Dim sRemarks As String
         Dim sValue As String
@@ -59,7 +59,7 @@ Partial Public Class frmMain
         Dim sBook As String
         Dim sPage As String
         Dim sMiscDesc As String
-        Dim sSignature As String
+        Dim sCreateDate As String
         Dim sUserName As String
 
         Dim sReturnTo As String
@@ -105,10 +105,10 @@ Partial Public Class frmMain
             mWarning = True
             Exit Sub
         End If
-        sTransType = cboDepartments.Text
+        sDeptName = cboDepartments.Text
 
 
-        lDeptID = GetDepartmentID(conDest, sTransType)
+        lDeptID = GetDepartmentID(conDest, sDeptName)
 
 
         sDocNumber = txtDocNumber.Text & String.Empty
@@ -205,7 +205,7 @@ Partial Public Class frmMain
                 sDateReturned = ""
 
                 ' The create and modify stamps are the time of conversion, not the filing time.
-                sSignature = DateValue(Now).ToShortDateString & " " & TimeValue(Now).ToShortTimeString
+                sCreateDate = DateValue(Now).ToShortDateString & " " & TimeValue(Now).ToShortTimeString
 
                 sModifiedDate = DateValue(Now).ToShortDateString & " " & TimeValue(Now).ToShortTimeString
 
@@ -275,7 +275,7 @@ Partial Public Class frmMain
                     IIf(SqlSafe(sReturnState) = "", "NULL", "'" & SqlSafe(sReturnState) & "'") & ", " & _
                     IIf(SqlSafe(sReturnPostalCode) = "", "NULL", "'" & SqlSafe(sReturnPostalCode) & "'") & ", " & _
                     IIf(sDateReturned.ToString = "", "NULL", "'" & sDateReturned & "'") & ", " & _
-                    "'" & sSignature & "', " & _
+                    "'" & sCreateDate & "', " & _
                     1 & ", " &
                     "'" & sModifiedDate & "', " & _
                     1 & ", " & _

@@ -20,7 +20,7 @@ Partial Public Class frmMain
         Dim rsSrc As Odbc.OdbcDataReader
         Dim dt As New DataTable
 
-        Dim i As Integer, j As Integer
+        Dim intVersion As Integer, j As Integer
 
         Dim strSQL As String
         Dim strDept As String, strStartDocNumber As String
@@ -34,7 +34,7 @@ Partial Public Class frmMain
 
         'The following variables are used for import and validation
         Dim strInstrCode As String, strInstrName As String
-        Dim strReceiptDt As String, strFiling As String
+        Dim strDocDate As String, strFiling As String
         Dim strUserName As String, strUserTitle As String
         Dim strItemType As String, strFromItem As String, strToItem As String
         Dim strBookNo As String, strBegPage As String, strEndPage As String
@@ -65,12 +65,12 @@ Partial Public Class frmMain
         ' Val turns blank or non-numeric input into 0, so "abc" behaves like no start number.
         Dim strDocNum As Integer = CInt(Val(strStartDocNumber & ""))
 
-        Dim strMinReceivingNumber As Integer = CInt(Val(txtReceiving.Text & ""))
+        Dim intMinReceivingNumber As Integer = CInt(Val(txtReceiving.Text & ""))
 
         Dim strRecNumClause As String = String.Empty
         ' Zero or a negative value adds no receiving-number filter.
-        If strMinReceivingNumber > 0 Then
-            strRecNumClause = " WHERE  ReceivingNumber >= " & strMinReceivingNumber
+        If intMinReceivingNumber > 0 Then
+            strRecNumClause = " WHERE  ReceivingNumber >= " & intMinReceivingNumber
         End If
 
         Dim numRows As Integer = CInt(Val(txtRows.Text & ""))
@@ -121,11 +121,11 @@ Partial Public Class frmMain
 
                     'DOCUMENT DATE
                     If Not rsSrc.Item("InstrumentDate-ISO") Is DBNull.Value Then
-                        strReceiptDt = Trim$(rsSrc.Item("InstrumentDate-ISO")) & ""
+                        strDocDate = Trim$(rsSrc.Item("InstrumentDate-ISO")) & ""
                         dirtyField = New DirtyFieldData
                         dirtyField.DataType = ConvertedDataType.Date
                         dirtyField.FieldName = "DocumentDate"
-                        dirtyField.SingleValue = strReceiptDt
+                        dirtyField.SingleValue = strDocDate
                         documentFields.Add(dirtyField)
                     End If
 
@@ -276,7 +276,7 @@ Partial Public Class frmMain
                     dtInsert = Now.Date + Now.TimeOfDay
                     dtCheck = Now.Date + Now.TimeOfDay
                     'Insert Document record
-                    i = 1
+                    intVersion = 1
 
                     'assign document values
                     Dim documentList As New List(Of Domain.Document)
@@ -362,7 +362,7 @@ Partial Public Class frmMain
                     Dim eventLogDto2 As Domain.EventLog = newEventLog
                     newEventLogList.Add(eventLogDto2)
 
-                    If i > 1 Then
+                    If intVersion > 1 Then
                         newEventLog = New Domain.EventLog
                         newEventLog.Title = "Modified"
                         newEventLog.Details = "Document " & strDocNumber & " was modified."

@@ -137,7 +137,7 @@ Partial Public Class frmMain
                     imageCount += 1
 
                     ' Acquire the next image from the source.
-                    Dim existingFileName As String = String.Format("{0}-{1}.tif", plainName, imageCount.ToString.PadLeft(4, "0"c))
+                    Dim pageFileName As String = String.Format("{0}-{1}.tif", plainName, imageCount.ToString.PadLeft(4, "0"c))
                     Dim image As Atalasoft.Imaging.AtalaImage = imageSrc.AcquireNext()
 
                     ' Save the image as a TIFF file.
@@ -146,7 +146,7 @@ Partial Public Class frmMain
                         Directory.CreateDirectory(strTempPath)
                     End If
 
-                    image.Save(strTempPath & existingFileName, encoder, Nothing)
+                    image.Save(strTempPath & pageFileName, encoder, Nothing)
 
                     ' Release the image.
                     imageSrc.Release(image)
@@ -217,7 +217,7 @@ Partial Public Class frmMain
         Dim nDocID As Integer
         Dim dtCreatedDate As Date = Now.Date + Now.TimeOfDay
         Dim dtModDate As Date = Now.Date + Now.TimeOfDay
-        Dim nCount2 As Integer = 1
+        Dim nVersion As Integer = 1
 
         Dim nullDate As Date?
         ' Pages can be set here because the caller has already counted every page.
@@ -253,19 +253,19 @@ Partial Public Class frmMain
                                       .UserID = 1, .ItemID = nDocID, .WorkStation = GetMachineName()}
         lstLogs.Add(eventLogConverted)
 
-        Dim stCreatedNew = New EventLog() With {.Title = "Created", _
+        Dim eventLogCreated = New EventLog() With {.Title = "Created", _
                                       .Details = String.Concat("Document ", strDocNumber, " created."), _
                                       .ItemType = 2, .EventDateTime = DateValue("1/1/1900"), _
                                       .ItemID = nDocID, .UserID = 1, .WorkStation = GetMachineName()}
-        lstLogs.Add(stCreatedNew)
+        lstLogs.Add(eventLogCreated)
 
-        If nCount2 > 1 Then
-            Dim stModifyNew = New EventLog() With {.Title = "Modified", _
+        If nVersion > 1 Then
+            Dim eventLogModified = New EventLog() With {.Title = "Modified", _
                                       .Details = String.Concat("Document ", strDocNumber, " was modified."), _
                                       .ItemType = 2, .EventDateTime = dtCreatedDate, _
                                       .ItemID = nDocID, .UserID = 1, _
                                       .WorkStation = String.Empty}
-            lstLogs.Add(stModifyNew)
+            lstLogs.Add(eventLogModified)
         End If
 
         DataController.EventLogProvider.StoreEventLogs(lstLogs)
@@ -391,7 +391,7 @@ Partial Public Class frmMain
                 For Each row As Object In dtText.Rows
                     If Val(row("DocNumber") & String.Empty) < nStartRecNum Then Continue For
                     'Build the file path and name.
-                    Dim strFileName2 As String = CStr(row("FileName"))
+                    Dim strImageFileName As String = CStr(row("FileName"))
 
                     Dim strDocNumber As String = String.Empty
                     If IsNumeric(row("DocNumber")) = True Then
@@ -409,7 +409,7 @@ Partial Public Class frmMain
                     nCount = nCount + 1
                     strSQL = nCount.ToString.PadLeft(4, "0")
 
-                    Dim strNewFileName2 As String = strDocNumber & "-" & strSQL & ".tif"
+                    Dim strNewFileName As String = strDocNumber & "-" & strSQL & ".tif"
 
                     'Copy the new image to the tiff directories.
                     Dim docFolder As DirectoryInfo = New DirectoryInfo(strPath)
@@ -434,15 +434,15 @@ Partial Public Class frmMain
                     End If
                     For Each docFile As FileInfo In docFolder.GetFiles("*.TIF", SearchOption.TopDirectoryOnly)
                         Me.UpdateStatus("Converting images for document " & strDocNumber, False)
-                        If docFile.Name = (strFileName2) Then
+                        If docFile.Name = (strImageFileName) Then
                             Try
-                                File.Move(docFile.FullName, strNewPath & "\" & strNewFileName2)
-                                Dim newImage = New Image() With {.DocID = nDocID, .RelativePath = relativeFilePath, .FileName = strNewFileName2, .PageNumber = nCount}
+                                File.Move(docFile.FullName, strNewPath & "\" & strNewFileName)
+                                Dim newImage = New Image() With {.DocID = nDocID, .RelativePath = relativeFilePath, .FileName = strNewFileName, .PageNumber = nCount}
                                 DataController.Images.StoreImage(newImage)
 
                             Catch exc As Exception
                                 'Image could not be converted.  Log the error.
-                                Me.WriteLogEntry(strNewFileName2 & " exception occurred working with image: " & exc.Message)
+                                Me.WriteLogEntry(strNewFileName & " exception occurred working with image: " & exc.Message)
                             End Try
                             Exit For
                         End If

@@ -299,7 +299,7 @@ Partial Public Class frmMain
                 newParty.SortOrder = cleanedParty.SortOrder
 
                 ' Places the grantee into an array
-                grantorArray.Add(newParty)
+                granteeArray.Add(newParty)
 
                 UpdateStatus("Converting grantee " & granteeName & " for doc " & docNumber, False)
 

@@ -29,7 +29,7 @@ Partial Public Class frmMain
         Dim strNotes As String
         Dim strReceivingNum As String
         Dim strSQL As String
-        Dim strSubDir As String
+        Dim strDeptName As String
 
         cmd.Connection = conSrc
         cmdDest.Connection = conDest
@@ -45,8 +45,8 @@ Partial Public Class frmMain
         End If
 
         ' get department id
-        strSubDir = cboDepartments.Text
-        intDeptID = GetDepartmentID(conDest, strSubDir)
+        strDeptName = cboDepartments.Text
+        intDeptID = GetDepartmentID(conDest, strDeptName)
 
         ' check to see if convert selected docs only - get starting receiving num
         lngReceivingNum = Val(txtReceiving.Text & String.Empty)

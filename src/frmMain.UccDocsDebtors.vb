@@ -499,8 +499,8 @@ Partial Public Class frmMain
             Dim strZipcode As String
             Dim strCity As String
             Dim strState As String
-            Dim strCSZ As String
-            Dim strSZ As String
+            Dim strWord As String
+            Dim strCityStateZip As String
 
             strAddress1 = String.Empty
             strAddress2 = String.Empty
@@ -509,8 +509,8 @@ Partial Public Class frmMain
 
             strCity = String.Empty
             strState = String.Empty
-            strSZ = String.Empty
-            strCSZ = String.Empty
+            strCityStateZip = String.Empty
+            strWord = String.Empty
 
             If Not rdrSrc("Address1") Is System.Convert.DBNull Then
                 strAddress1 = Trim$(rdrSrc("Address1")) & String.Empty
@@ -541,55 +541,55 @@ Partial Public Class frmMain
             If String.IsNullOrEmpty(strZipcode) Then
                 'Get the ZIP either from Address3 or Address2
                 If String.IsNullOrEmpty(strAddress3) Then
-                    strSZ = strAddress2
+                    strCityStateZip = strAddress2
                 Else
-                    strSZ = strAddress3
+                    strCityStateZip = strAddress3
                 End If
 
-                ' With no space in the line, no token is taken. strCSZ stays empty and the whole
+                ' With no space in the line, no token is taken. strWord stays empty and the whole
                 ' line is left as the city.
-                If strSZ.Contains(" ") Then
-                    strCSZ = Microsoft.VisualBasic.Right(strSZ, (strSZ.Length - (strSZ.LastIndexOf(" ") + 1)))
+                If strCityStateZip.Contains(" ") Then
+                    strWord = Microsoft.VisualBasic.Right(strCityStateZip, (strCityStateZip.Length - (strCityStateZip.LastIndexOf(" ") + 1)))
                 End If
 
                 ' A 5- or 10-character token whose first five characters are numeric counts as a
                 ' ZIP.
-                If (strCSZ.Length = 5 Or strCSZ.Length = 10) And IsNumeric(Microsoft.VisualBasic.Left(strCSZ, 5)) Then
-                    strZipcode = strCSZ
+                If (strWord.Length = 5 Or strWord.Length = 10) And IsNumeric(Microsoft.VisualBasic.Left(strWord, 5)) Then
+                    strZipcode = strWord
                 Else
                     strZipcode = String.Empty
                     ' A last token that is not ZIP-shaped is taken as the state, for example
                     ' "City, ST".
-                    strState = strCSZ.ToUpper
+                    strState = strWord.ToUpper
                 End If
 
                 'clear the state from the zip, if one exists.
-                strSZ = Trim(strSZ.Substring(0, strSZ.Length - (strCSZ.Length)))
-                strCSZ = String.Empty
+                strCityStateZip = Trim(strCityStateZip.Substring(0, strCityStateZip.Length - (strWord.Length)))
+                strWord = String.Empty
 
                 If String.IsNullOrEmpty(strState) Then
-                    If strSZ.Contains(" ") Then
-                        strCSZ = Microsoft.VisualBasic.Right(strSZ, (strSZ.Length - (strSZ.LastIndexOf(" ") + 1)))
+                    If strCityStateZip.Contains(" ") Then
+                        strWord = Microsoft.VisualBasic.Right(strCityStateZip, (strCityStateZip.Length - (strCityStateZip.LastIndexOf(" ") + 1)))
                     End If
                 End If
 
                 ' Only a 2-character token becomes the state. Anything else is logged.
-                If String.IsNullOrEmpty(strState) And strCSZ.Length = 2 Then
-                    strState = strCSZ.ToUpper
+                If String.IsNullOrEmpty(strState) And strWord.Length = 2 Then
+                    strState = strWord.ToUpper
                 ElseIf Not String.IsNullOrEmpty(strState) Then
                     ' The state was already taken from the last token.
-                ElseIf String.IsNullOrEmpty(strCSZ) Then
+                ElseIf String.IsNullOrEmpty(strWord) Then
                     WriteLogEntry(strDocNumber & "> no correct state listing for debtor party address.")
                 Else
                     WriteLogEntry(strDocNumber & "> Invalid state format for debtor party address.")
                 End If
 
                 ' The token taken is cut from the city text whether or not it became the state.
-                strSZ = Trim(strSZ.Substring(0, strSZ.Length - strCSZ.Length))
-                strCSZ = String.Empty
+                strCityStateZip = Trim(strCityStateZip.Substring(0, strCityStateZip.Length - strWord.Length))
+                strWord = String.Empty
 
-                If Not String.IsNullOrEmpty(strSZ) Then
-                    strCity = Trim(strSZ)
+                If Not String.IsNullOrEmpty(strCityStateZip) Then
+                    strCity = Trim(strCityStateZip)
                 Else
                     strCity = String.Empty
                 End If
@@ -602,48 +602,48 @@ Partial Public Class frmMain
             Else 'zip is not blank and we need to check for state and other stuff.
                 'Get the ZIP either from Address3 or Address2
                 If String.IsNullOrEmpty(strAddress3) Then
-                    strSZ = strAddress2
+                    strCityStateZip = strAddress2
                 Else
-                    strSZ = strAddress3
+                    strCityStateZip = strAddress3
                 End If
 
-                If strSZ.Contains(" ") Then
-                    strCSZ = Microsoft.VisualBasic.Right(strSZ, (strSZ.Length - (strSZ.LastIndexOf(" ") + 1)))
+                If strCityStateZip.Contains(" ") Then
+                    strWord = Microsoft.VisualBasic.Right(strCityStateZip, (strCityStateZip.Length - (strCityStateZip.LastIndexOf(" ") + 1)))
                 End If
 
                 ' When ZipCode is filled, a ZIP-shaped last token is dropped from the city text
                 ' but never replaces the ZipCode column. Any other last token is taken as the
                 ' state.
-                If strCSZ.Length = 5 Or strCSZ.Length = 10 And IsNumeric(Microsoft.VisualBasic.Left(strCSZ, 5)) Then
+                If strWord.Length = 5 Or strWord.Length = 10 And IsNumeric(Microsoft.VisualBasic.Left(strWord, 5)) Then
                 Else
-                    strState = strCSZ.ToUpper
+                    strState = strWord.ToUpper
                 End If
 
-                strSZ = Trim(strSZ.Substring(0, strSZ.Length - strCSZ.Length))
-                strCSZ = String.Empty
+                strCityStateZip = Trim(strCityStateZip.Substring(0, strCityStateZip.Length - strWord.Length))
+                strWord = String.Empty
 
                 If String.IsNullOrEmpty(strState) Then
-                    If strSZ.Contains(" ") Then
-                        strCSZ = Microsoft.VisualBasic.Right(strSZ, (strSZ.Length - (strSZ.LastIndexOf(" ") + 1)))
+                    If strCityStateZip.Contains(" ") Then
+                        strWord = Microsoft.VisualBasic.Right(strCityStateZip, (strCityStateZip.Length - (strCityStateZip.LastIndexOf(" ") + 1)))
                     End If
                 End If
 
-                If String.IsNullOrEmpty(strState) And strCSZ.Length = 2 Then
-                    strState = strCSZ.ToUpper
+                If String.IsNullOrEmpty(strState) And strWord.Length = 2 Then
+                    strState = strWord.ToUpper
                 ElseIf Not String.IsNullOrEmpty(strState) Then
                     ' The state was already taken from the last token.
-                ElseIf String.IsNullOrEmpty(strCSZ) Then
+                ElseIf String.IsNullOrEmpty(strWord) Then
                     WriteLogEntry(strDocNumber & "> no correct state listing for debtor party address.")
                 Else
                     WriteLogEntry(strDocNumber & "> Invalid state format for debtor party address.")
                 End If
 
-                strSZ = Trim(strSZ.Substring(0, strSZ.Length - strCSZ.Length))
+                strCityStateZip = Trim(strCityStateZip.Substring(0, strCityStateZip.Length - strWord.Length))
 
-                strCSZ = String.Empty
+                strWord = String.Empty
 
-                If Not String.IsNullOrEmpty(strSZ) Then
-                    strCity = Trim(strSZ)
+                If Not String.IsNullOrEmpty(strCityStateZip) Then
+                    strCity = Trim(strCityStateZip)
                 Else
                     strCity = String.Empty
                 End If

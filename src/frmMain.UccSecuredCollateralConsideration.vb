@@ -30,10 +30,10 @@ Partial Public Class frmMain
         Dim seq As Integer
         Dim DocID As Integer
         Dim PartyID As Integer
-        Dim vAddress2 As String
+        Dim vCityStateZip As String
         Dim vState As String
         Dim vCity As String
-        Dim vZip As String
+        Dim vWord As String
 
         CmdSrc.Connection = conSrc
         CmdDest.Connection = conDest
@@ -154,8 +154,8 @@ Partial Public Class frmMain
             zipcode = String.Empty
             vCity = String.Empty
             vState = String.Empty
-            vAddress2 = String.Empty
-            vZip = String.Empty
+            vCityStateZip = String.Empty
+            vWord = String.Empty
 
             If rsSrc.Item("Address1") IsNot DBNull.Value Then
                 address1 = Trim(CStr(rsSrc.Item("Address1"))) & String.Empty
@@ -184,82 +184,82 @@ Partial Public Class frmMain
                 ' dropped.
                 If String.IsNullOrEmpty(zipcode) Then
                     If String.IsNullOrEmpty(address3) Then
-                        vAddress2 = address2
+                        vCityStateZip = address2
                     Else
-                        vAddress2 = address3
+                        vCityStateZip = address3
                     End If
-                    If vAddress2.Contains(" ") Then
-                        vZip = Strings.Right(vAddress2, vAddress2.Length - (vAddress2.LastIndexOf(" ") + 1))
+                    If vCityStateZip.Contains(" ") Then
+                        vWord = Strings.Right(vCityStateZip, vCityStateZip.Length - (vCityStateZip.LastIndexOf(" ") + 1))
                     End If
                     ' A 5- or 10-character last word, such as "62701" or "62701-1234", counts as a
                     ' zip when its first five characters are numeric.
-                    If (vZip.Length = 5 Or vZip.Length = 10) And IsNumeric(Strings.Left(vZip, 5)) Then
-                        zipcode = vZip
+                    If (vWord.Length = 5 Or vWord.Length = 10) And IsNumeric(Strings.Left(vWord, 5)) Then
+                        zipcode = vWord
                     Else
                         zipcode = String.Empty
                         ' A last word that is not zip-shaped is taken as the state, so
                         ' "SPRINGFIELD IL" yields state IL and no zip. With no space in the line
                         ' the word is empty and the state stays empty.
-                        vState = vZip.ToUpper
+                        vState = vWord.ToUpper
                     End If
-                    vAddress2 = Trim(vAddress2.Substring(0, vAddress2.Length - vZip.Length))
-                    vZip = String.Empty
+                    vCityStateZip = Trim(vCityStateZip.Substring(0, vCityStateZip.Length - vWord.Length))
+                    vWord = String.Empty
                     ' The word before the last is examined only when no state has been found yet.
                     If String.IsNullOrEmpty(vState) Then
-                        If vAddress2.Contains(" ") Then vZip = Strings.Right(vAddress2, vAddress2.Length - (vAddress2.LastIndexOf(" ") + 1))
+                        If vCityStateZip.Contains(" ") Then vWord = Strings.Right(vCityStateZip, vCityStateZip.Length - (vCityStateZip.LastIndexOf(" ") + 1))
                     End If
-                    If String.IsNullOrEmpty(vState) And vZip.Length = 2 Then
-                        vState = vZip.ToUpper
+                    If String.IsNullOrEmpty(vState) And vWord.Length = 2 Then
+                        vState = vWord.ToUpper
                     ElseIf Not String.IsNullOrEmpty(vState) Then
                         ' The state was already taken from the last word.
-                    ElseIf String.IsNullOrEmpty(vZip) Then
+                    ElseIf String.IsNullOrEmpty(vWord) Then
                         WriteLogEntry(strDocNumber & "> no correct state listing for secured party address.")
                     Else
                         WriteLogEntry(strDocNumber & "> Invalid state format for secured party address.")
                     End If
                     ' Whatever word was examined is removed, including one logged as an invalid
                     ' state, so it does not end up in the city.
-                    vAddress2 = Trim(vAddress2.Substring(0, vAddress2.Length - vZip.Length))
-                    vZip = String.Empty
-                    If Not String.IsNullOrEmpty(vAddress2) Then
-                        vCity = Trim(vAddress2)
+                    vCityStateZip = Trim(vCityStateZip.Substring(0, vCityStateZip.Length - vWord.Length))
+                    vWord = String.Empty
+                    If Not String.IsNullOrEmpty(vCityStateZip) Then
+                        vCity = Trim(vCityStateZip)
                     Else
                         vCity = String.Empty
                     End If
                     If vCity.EndsWith(",") Then vCity = vCity.Substring(0, vCity.Length - 1)
                 Else
                     If String.IsNullOrEmpty(address3) Then
-                        vAddress2 = address2
+                        vCityStateZip = address2
                     Else
-                        vAddress2 = address3
+                        vCityStateZip = address3
                     End If
-                    If vAddress2.Contains(" ") Then
-                        vZip = Strings.Right(vAddress2, vAddress2.Length - (vAddress2.LastIndexOf(" ") + 1))
+                    If vCityStateZip.Contains(" ") Then
+                        vWord = Strings.Right(vCityStateZip, vCityStateZip.Length - (vCityStateZip.LastIndexOf(" ") + 1))
                     End If
                     ' With ZipCode present, a zip-shaped last word is dropped from the city text
                     ' and the column value is kept. Any other last word is taken as the state.
-                    If vZip.Length = 5 Or vZip.Length = 10 And IsNumeric(Strings.Left(vZip, 5)) Then
+                    If vWord.Length = 5 Or vWord.Length = 10 And IsNumeric(Strings.Left(vWord, 5)) Then
                     Else
-                        vState = vZip.ToUpper
+                        vState = vWord.ToUpper
                     End If
-                    vAddress2 = Trim(vAddress2.Substring(0, vAddress2.Length - vZip.Length))
-                    vZip = String.Empty
+                    vCityStateZip = Trim(vCityStateZip.Substring(0, vCityStateZip.Length - vWord.Length))
+                    vWord = String.Empty
                     If String.IsNullOrEmpty(vState) Then
-                        If vAddress2.Contains(" ") Then vZip = Strings.Right(vAddress2, vAddress2.Length - (vAddress2.LastIndexOf(" ") + 1))
+                        If vCityStateZip.Contains(" ") Then vWord = Strings.Right(vCityStateZip, vCityStateZip.Length - (vCityStateZip.LastIndexOf(" ") + 1))
                     End If
-                    If String.IsNullOrEmpty(vState) And vZip.Length = 2 Then
-                        vState = vZip.ToUpper
+                    If String.IsNullOrEmpty(vState) And vWord.Length = 2 Then
+                        vState = vWord.ToUpper
                     ElseIf Not String.IsNullOrEmpty(vState) Then
                         ' The state was already taken from the last word.
-                    ElseIf String.IsNullOrEmpty(vZip) Then
+                    ElseIf String.IsNullOrEmpty(vWord) Then
                         WriteLogEntry(strDocNumber & "> no correct state listing for secured party address.")
                     Else
                         WriteLogEntry(strDocNumber & "> Invalid state format for secured party address.")
                     End If
-                    vAddress2 = Trim(vAddress2.Substring(0, vAddress2.Length - vZip.Length))
-                    vZip = String.Empty
-                    If Not String.IsNullOrEmpty(vAddress2) Then
-                        vCity = Trim(vAddress2)
+                    vCityStateZip = Trim(vCityStateZip.Substring(0, vCityStateZip.Length - vWord.Length))
+                    vWord = String.Empty
+                    If Not String.IsNullOrEmpty(vCityStateZip) Then
+                        vCity = Trim(vCityStateZip)
                     Else
                         vCity = String.Empty
                     End If
