@@ -35,7 +35,6 @@ Partial Public Class frmMain
         Dim rsSrc As OdbcDataReader
 
 
-        Dim i As Date
         Dim dblValue As Decimal
         Dim sSQL As String
 
@@ -87,7 +86,7 @@ Partial Public Class frmMain
         sReturnPostalCode = ""
         sRemarks = ""
         sCustom = ""
-        dblAmount = CDec(0)
+        dblAmount = 0
         sNotes = ""
         lPages = 0
         lBookTypeID = 0
@@ -217,7 +216,6 @@ Partial Public Class frmMain
                 If Not IsDate(sRecordDate) Then
                     WriteLogEntry(sDocNumber & "> Invalid record date time " & sRecordDate & ". Defaulting to 1/1/1900.")
                     sRecordDate = "1/1/1900"
-                    i = DateValue(sRecordDate)
                 End If
 
                 ' While this stays empty, no 'Modified' event is written for the document.

@@ -63,9 +63,7 @@ Partial Public Class frmMain
         lngDeptID = GetDepartmentID(conDest, strDept)
         strStartDocNumber = txtDocNumber.Text & ""
         ' Val turns blank or non-numeric input into 0, so "abc" behaves like no start number.
-        Dim strDocNum As Integer = CInt(Val(strStartDocNumber & ""))
-
-        Dim intMinReceivingNumber As Integer = CInt(Val(txtReceiving.Text & ""))
+        Dim intMinReceivingNumber As Integer = Val(txtReceiving.Text & "")
 
         Dim strRecNumClause As String = String.Empty
         ' Zero or a negative value adds no receiving-number filter.
@@ -73,7 +71,7 @@ Partial Public Class frmMain
             strRecNumClause = " WHERE  ReceivingNumber >= " & intMinReceivingNumber
         End If
 
-        Dim numRows As Integer = CInt(Val(txtRows.Text & ""))
+        Dim numRows As Integer = Val(txtRows.Text & "")
         Dim rowsClause As String = String.Empty
         ' Zero or blank means no TOP clause, so every matching row is read.
         If numRows > 0 Then
@@ -153,14 +151,12 @@ Partial Public Class frmMain
                         tempUser.Title = String.Empty
                         tempUser.Password = String.Empty
 
-                        Dim userDto As Domain.User = tempUser
-
                         ' A user name not found in the destination is created with empty name,
                         ' title and password. A failed store is only logged, and the second lookup
                         ' then decides which ID is used.
                         If lngUserID = 0 Then
                             Try
-                                DataController.Users.StoreUser(userDto)
+                                DataController.Users.StoreUser(tempUser)
                             Catch ex As Exception
                                 WriteLogEntry("Exception occurred adding user " & strUserName & ": " & ex.Message)
                             Finally
@@ -312,15 +308,13 @@ Partial Public Class frmMain
                     newDocument.ReleasedBy = String.Empty
                     newDocument.ReceiptID = 0
 
-                    Dim docDto As Domain.Document
-                    docDto = newDocument
-                    documentList.Add(docDto)
+                    documentList.Add(newDocument)
 
                     'NEW - INSERT 1 DOCUMENT AT A TIME
                     Try
                         ' A failed insert is logged and the rest of the document is skipped, so no
                         ' event log or book/page link is stored against another document's ID.
-                        DataController.Documents.StoreDocument(docDto)
+                        DataController.Documents.StoreDocument(newDocument)
                     Catch ex As Exception
                         WriteLogEntry("Exception occurred writing document " & strDocNumber & ": " & ex.Message)
                         strLastDocNumber = strDocNumber
@@ -346,8 +340,7 @@ Partial Public Class frmMain
                     newEventLog.UserID = 1
                     newEventLog.ItemID = lngDocID
                     newEventLog.WorkStation = GetMachineName()
-                    Dim eventLogDto As Domain.EventLog = newEventLog
-                    newEventLogList.Add(eventLogDto)
+                    newEventLogList.Add(newEventLog)
 
                     newEventLog = New Domain.EventLog
                     newEventLog.Title = "Created"
@@ -359,8 +352,7 @@ Partial Public Class frmMain
                     newEventLog.ItemID = lngDocID
                     newEventLog.UserID = lngUserID
                     newEventLog.WorkStation = GetMachineName()
-                    Dim eventLogDto2 As Domain.EventLog = newEventLog
-                    newEventLogList.Add(eventLogDto2)
+                    newEventLogList.Add(newEventLog)
 
                     If intVersion > 1 Then
                         newEventLog = New Domain.EventLog
@@ -371,8 +363,7 @@ Partial Public Class frmMain
                         newEventLog.ItemID = lngDocID
                         newEventLog.UserID = 1
                         newEventLog.WorkStation = String.Empty
-                        Dim eventLogDto3 As Domain.EventLog = newEventLog
-                        newEventLogList.Add(eventLogDto3)
+                        newEventLogList.Add(newEventLog)
                     End If
                     'END EVENT LOG IMPORT
 
@@ -393,8 +384,7 @@ Partial Public Class frmMain
                         newInst.BookTypeID = 0
                         newInst.Party1 = String.Empty
                         newInst.Party2 = String.Empty
-                        Dim dtoInst As Instrument = newInst
-                        instToStore.Add(dtoInst)
+                        instToStore.Add(newInst)
 
                         ConversionStorage.DataController.Instruments.StoreInstruments(instToStore)
 
@@ -407,8 +397,7 @@ Partial Public Class frmMain
                     newDocInst.InstrumentId = lngInstID
                     newDocInst.Book = bookNum
                     newDocInst.Page = pageNum
-                    Dim dtoDocInst As DocumentInstrument = newDocInst
-                    DataController.DocumentInstruments.StoreDocumentInstrument(dtoDocInst)
+                    DataController.DocumentInstruments.StoreDocumentInstrument(newDocInst)
 
                     ' Lets the form repaint and handle input between documents during a long run.
                     System.Windows.Forms.Application.DoEvents()
@@ -495,7 +484,6 @@ Partial Public Class frmMain
                 newInstrument.BookTypeID = 0
                 newInstrument.Party1 = String.Empty
                 newInstrument.Party2 = String.Empty
-                Dim instDto As Instrument = newInstrument
 
                 Dim lngInstID As Integer
 
@@ -506,7 +494,7 @@ Partial Public Class frmMain
                 ' be cleared first.
                 cmdDest.Parameters.Clear()
                 ' A null cleaned name is sent as an empty string.
-                cmdDest.Parameters.AddWithValue("@Name", If(instDto.Name, String.Empty))
+                cmdDest.Parameters.AddWithValue("@Name", If(newInstrument.Name, String.Empty))
 
                 ' When no row matches, ExecuteScalar's result concatenated with an empty string is
                 ' blank, and Val gives 0.
@@ -515,7 +503,7 @@ Partial Public Class frmMain
                 ' Existing instruments are matched by name only. A new name is added even if its
                 ' code is already used.
                 If lngInstID = 0 Then
-                    DataController.Instruments.StoreInstrument(instDto)
+                    DataController.Instruments.StoreInstrument(newInstrument)
                 End If
             End If
         Loop

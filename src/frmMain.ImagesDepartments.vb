@@ -53,9 +53,6 @@ Partial Public Class frmMain
         ' Create the encoder.
         Dim encoder As New Atalasoft.Imaging.Codec.TiffEncoder(CType(2, Atalasoft.Imaging.Codec.TiffCompression))
 
-        ' Define the path to the images
-        Dim fullImageSourcePath As String = sourcePath
-
         ' Define the path to the text file
         conText.ConnectionString = TEXT_CONSTR & sourcePath
         conText.Open()
@@ -407,9 +404,7 @@ Partial Public Class frmMain
 
                     'Add to the image counter and build the new file name.
                     nCount = nCount + 1
-                    strSQL = nCount.ToString.PadLeft(4, "0")
-
-                    Dim strNewFileName As String = strDocNumber & "-" & strSQL & ".tif"
+                    Dim strNewFileName As String = strDocNumber & "-" & nCount.ToString.PadLeft(4, "0") & ".tif"
 
                     'Copy the new image to the tiff directories.
                     Dim docFolder As DirectoryInfo = New DirectoryInfo(strPath)

@@ -445,7 +445,6 @@ Partial Public Class frmMain
         Dim relatedDocID As Integer
         Dim deptID As Integer
         Dim deptName As String
-        Dim tmp As Double
 
 
         ' Links command to source database
@@ -480,23 +479,21 @@ Partial Public Class frmMain
             ' Numeric document numbers go through Val, so leading zeros are dropped, for example
             ' "00045" becomes "45".
             If IsNumeric(docNumber) Then
-                tmp = Val(docNumber & "")
-                docNumber = tmp.ToString()
+                docNumber = Val(docNumber & "").ToString()
             End If
 
             If reader.Item("RelatedDocNum") IsNot System.Convert.DBNull Then
                 relatedDocNumber = Trim(reader.Item("RelatedDocNum")) & ""
                 If IsNumeric(relatedDocNumber) Then
-                    tmp = Val(relatedDocNumber & "")
-                    relatedDocNumber = tmp.ToString()
+                    relatedDocNumber = Val(relatedDocNumber & "").ToString()
                 End If
             Else
                 relatedDocNumber = ""
             End If
 
             ' Looks up the DocID from the output database for the document
-            docID = GetDocID(conDest, docNumber, deptID) & ""
-            relatedDocID = GetDocID(conDest, relatedDocNumber) & ""
+            docID = GetDocID(conDest, docNumber, deptID)
+            relatedDocID = GetDocID(conDest, relatedDocNumber)
             ' When the related document exists, its number is cleared so the link is held by ID
             ' alone. Otherwise the number text is stored along with whatever ID the lookup
             ' returned.

@@ -55,7 +55,7 @@ Partial Public Class frmMain
         ' is read. "1200abc" gives 1200.
         Dim intReceivingNum As Integer = Val(txtReceiving.Text & String.Empty)
         Dim strRecNumWhere As String = String.Empty
-        If intReceivingNum > 0 Then strRecNumWhere = " WHERE ReceivingNumber >= " & CStr(intReceivingNum)
+        If intReceivingNum > 0 Then strRecNumWhere = " WHERE ReceivingNumber >= " & intReceivingNum
         ' Combined with the >= filter, the ordering lets a run restart from a given receiving
         ' number.
         strSQL = "SELECT * FROM UCADCPP_UCADCPP.TXT" & strRecNumWhere & " ORDER BY ReceivingNumber"
@@ -141,8 +141,8 @@ Partial Public Class frmMain
             ' The lookup matches on the raw seq rather than cleaned.SortOrder, so it finds the
             ' stored party only while the cleaner leaves SortOrder unchanged. If several rows
             ' match, ExecuteScalar returns the first row's PartyID.
-            strSQL = "SELECT PartyID FROM Parties WHERE DocID = " & CStr(DocID) & _
-              " AND PartyType = 1 AND SortOrder = " & CStr(seq)
+            strSQL = "SELECT PartyID FROM Parties WHERE DocID = " & DocID & _
+              " AND PartyType = 1 AND SortOrder = " & seq
             CmdDest.CommandText = strSQL
             ' With no matching row ExecuteScalar returns Nothing. Appending String.Empty turns
             ' that into "", and Val gives 0, so the address write below is skipped.
@@ -339,7 +339,7 @@ Partial Public Class frmMain
         ' query below.
         Dim intReceivingNum As Integer = Val(txtReceiving.Text & String.Empty)
         Dim strRecNumWhere As String = String.Empty
-        If intReceivingNum > 0 Then strRecNumWhere = " WHERE ReceivingNumber >= " & CStr(intReceivingNum)
+        If intReceivingNum > 0 Then strRecNumWhere = " WHERE ReceivingNumber >= " & intReceivingNum
         strSQL = "SELECT * FROM UCAICPP_UCAICPP.TXT" & strRecNumWhere & " ORDER BY ReceivingNumber"
         CmdSrc.CommandText = strSQL
         rsSrc = CmdSrc.ExecuteReader
@@ -537,7 +537,7 @@ Partial Public Class frmMain
 
         Dim intReceivingNum As Integer = Val(txtReceiving.Text & String.Empty)
         Dim strRecNumWhere As String = String.Empty
-        If intReceivingNum > 0 Then strRecNumWhere = " WHERE ReceivingNumber >= " & CStr(intReceivingNum)
+        If intReceivingNum > 0 Then strRecNumWhere = " WHERE ReceivingNumber >= " & intReceivingNum
         strSQL = "SELECT * FROM UCAHCPP_UCAHCPP.TXT" & strRecNumWhere & " ORDER BY ReceivingNumber"
         CmdSrc.CommandText = strSQL
         rsSrc = CmdSrc.ExecuteReader
@@ -546,7 +546,7 @@ Partial Public Class frmMain
             sLoanAmount = String.Empty
             If Not rsSrc.Item("ReceivingNumber") Is System.Convert.DBNull Then vDocNumber = Trim(CStr(rsSrc.Item("ReceivingNumber"))) & String.Empty
             docID = modMain.GetDocID(conDest, vDocNumber, DeptID)
-            If Not rsSrc.Item("LoanAmount") Is System.Convert.DBNull Then sLoanAmount = CStr(rsSrc.Item("LoanAmount") & String.Empty)
+            If Not rsSrc.Item("LoanAmount") Is System.Convert.DBNull Then sLoanAmount = rsSrc.Item("LoanAmount") & String.Empty
             ' Val reads only the leading numeric part: "1500.00" gives 1500, "1,500" gives 1 and
             ' "$1500" gives 0.
             decLoanAmount = Val(sLoanAmount & String.Empty)
