@@ -13,17 +13,13 @@ Public Class CollateralTextCleaner
                 Case "DocNumber"
                     currDocNum = item.SingleValue
                 Case "Year"
-                    Dim yr As String = item.SingleValue
-                    cleanCollateral.Yr = yr
+                    cleanCollateral.Yr = item.SingleValue
                 Case "Make"
-                    Dim make As String = item.SingleValue
-                    cleanCollateral.Make = make
+                    cleanCollateral.Make = item.SingleValue
                 Case "VIN"
-                    Dim vin As String = item.SingleValue
-                    cleanCollateral.VIN = vin
+                    cleanCollateral.VIN = item.SingleValue
                 Case "Notes"
-                    Dim notes As String = item.SingleValue
-                    cleanCollateral.Notes = notes
+                    cleanCollateral.Notes = item.SingleValue
             End Select
         Next
 

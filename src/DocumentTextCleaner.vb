@@ -14,14 +14,13 @@ Public Class DocumentTextCleaner
                     cleanedDocument.DocNumber = docNumForApp
 
                 Case "Instrument"
-                    Dim dString As String = df.SingleValue
                     ' Concatenating with & turns a Nothing value into an empty string.
-                    cleanedDocument.Instrument = dString & String.Empty
+                    cleanedDocument.Instrument = df.SingleValue & String.Empty
 
                 Case "DocumentDate"
                     If df.SingleValue Is Nothing Then
                     Else
-                        Dim dString As String = df.SingleValue.ToString
+                        Dim dString As String = df.SingleValue
                         ' A Nothing value leaves DocDate unset and writes no log entry. Years of
                         ' 1800 or earlier are rejected, so "12/31/1800" fails.
                         If (IsDate(dString)) AndAlso (Year(CDate(dString)) > 1800) Then

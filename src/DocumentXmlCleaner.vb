@@ -12,7 +12,7 @@ Public Class DocumentXmlCleaner
     ''' name not listed below is ignored.
     ''' </summary>
     Public Shared Function Clean(dirtyDocumentFields As List(Of DirtyDocumentField)) As DirtyDocument
-        Dim bookPage, parsedBook, parsedPage, grantor, grantee, parcelNumber As String
+        Dim bookPage, parsedBook, parsedPage As String
         Dim cleanDocument As New DirtyDocument
         ' Columns added by name alone are String-typed. Numbers such as RowCount and Sort are
         ' therefore stored as text.
@@ -160,25 +160,25 @@ Public Class DocumentXmlCleaner
                         ' A value ending in "T" loses its last three characters and is then
                         ' trimmed. A 22-character value keeps its first 19.
                         If recDate.EndsWith("T") Then
-                            recDate = Trim(recDate.Substring(0, recDate.Length - 3)).ToString
+                            recDate = Trim(recDate.Substring(0, recDate.Length - 3))
                         End If
                         ' Text that is not a date is kept as it is. The output follows the
                         ' current culture, for example "3/4/2012 2:05:00 PM" under en-US.
-                        If IsDate(recDate) Then recDate = CDate(DateValue(recDate)).ToShortDateString & " " & CDate(TimeValue(recDate)).ToLongTimeString
+                        If IsDate(recDate) Then recDate = DateValue(recDate).ToShortDateString & " " & TimeValue(recDate).ToLongTimeString
                         .RecordDateTime = recDate
                     Case "DocDate"
                         Dim docDate As String = dirtyDocumentField.SingleValue
                         If docDate.EndsWith("T") Then
-                            docDate = Trim(docDate.Substring(0, docDate.Length - 3)).ToString
+                            docDate = Trim(docDate.Substring(0, docDate.Length - 3))
                         End If
 
                         ' An empty or unparseable DocDate becomes 1/1/1900 instead of staying
                         ' blank.
                         If Not String.IsNullOrEmpty(docDate) Then
                             If IsDate(docDate) Then
-                                docDate = CDate(DateValue(docDate)).ToShortDateString
+                                docDate = DateValue(docDate).ToShortDateString
                             Else
-                                docDate = CDate(DateValue("1/1/1900")).ToShortDateString
+                                docDate = DateValue("1/1/1900").ToShortDateString
                             End If
                         Else
                             docDate = DateValue("1/1/1900")
@@ -218,13 +218,11 @@ Public Class DocumentXmlCleaner
                     Case "SixtyFourthSection"
                         Dim rowCount As Integer = 1
                         For Each value In dirtyDocumentField.Values
-                            Dim sixtyFourth As String = value
-
                             Dim row As DataRow
                             row = legalTable.NewRow
                             ' String.Concat with String.Empty stores "" instead of Nothing in the
                             ' cell. The same pattern is used for every staged value below.
-                            row("SixtyFourth") = String.Concat(sixtyFourth, String.Empty)
+                            row("SixtyFourth") = String.Concat(value, String.Empty)
                             row("RowCount") = rowCount
                             legalTable.Rows.Add(row)
 
@@ -407,9 +405,8 @@ Public Class DocumentXmlCleaner
                         ' SortOrder is 1-based and counts separately for grantors and grantees.
                         Dim sortOrder As Integer = 1
                         For Each value In dirtyDocumentField.Values
-                            grantor = value
                             .Grantors.Add(New Party With {
-                                            .PartyName = grantor,
+                                            .PartyName = value,
                                             .PartyType = ConversionStorage.Domain.Enumerations.DocumentPartyType.firstPartyGrantors,
                                             .SortOrder = sortOrder
                                             })
@@ -418,35 +415,31 @@ Public Class DocumentXmlCleaner
                     Case "GranteeName"
                         Dim sortOrder As Integer = 1
                         For Each value In dirtyDocumentField.Values
-                            grantee = value
                             .Grantees.Add(New Party With {
-                                            .PartyName = grantee,
+                                            .PartyName = value,
                                             .PartyType = ConversionStorage.Domain.Enumerations.DocumentPartyType.secondPartyGrantees,
                                             .SortOrder = sortOrder
                                             })
                             sortOrder += 1
                         Next
                     Case "GroomName"
-                        Dim name As String = dirtyDocumentField.SingleValue
                         ' GroomName and BrideName always use SortOrder 1. If GrantorName or
                         ' GranteeName values are present as well, two parties can share order 1.
                         .Grantors.Add(New Party With {
-                                      .PartyName = name,
+                                      .PartyName = dirtyDocumentField.SingleValue,
                                       .PartyType = ConversionStorage.Domain.Enumerations.DocumentPartyType.firstPartyGrantors,
                                       .SortOrder = 1
                                       })
                     Case "BrideName"
-                        Dim name As String = dirtyDocumentField.SingleValue
                         .Grantees.Add(New Party With {
-                                      .PartyName = name,
+                                      .PartyName = dirtyDocumentField.SingleValue,
                                       .PartyType = ConversionStorage.Domain.Enumerations.DocumentPartyType.secondPartyGrantees,
                                       .SortOrder = 1
                                       })
                     Case "ParcelNumber"
                         For Each value In dirtyDocumentField.Values
-                            parcelNumber = value
                             .ParcelNumber.Add(New AssessorNumber With {
-                                                .AssessorNumber = parcelNumber
+                                                .AssessorNumber = value
                                                 })
                         Next
                     Case "RelatedBookPage"
@@ -476,12 +469,10 @@ Public Class DocumentXmlCleaner
                         ' through RowCount.
                         If relatedBookTable.Rows.Count = 0 Then
                             For Each value In dirtyDocumentField.Values
-                                Dim relatedBook As String
-                                relatedBook = value
                                 Dim row As DataRow
                                 row = relatedBookTable.NewRow
                                 row("RelatedDocNumber") = String.Empty
-                                row("RelatedBook") = String.Concat(relatedBook, String.Empty)
+                                row("RelatedBook") = String.Concat(value, String.Empty)
                                 row("RelatedPage") = String.Empty
                                 row("RowCount") = rowCount
                                 relatedBookTable.Rows.Add(row)
@@ -492,11 +483,9 @@ Public Class DocumentXmlCleaner
                             ' no row matches, rowCount does not advance, so this value and every
                             ' later one are dropped.
                             For Each value In dirtyDocumentField.Values
-                                Dim relatedBook As String
-                                relatedBook = value
                                 For Each row As DataRow In relatedBookTable.Rows
                                     If row("RowCount") = rowCount Then
-                                        row("RelatedBook") = String.Concat(relatedBook, String.Empty)
+                                        row("RelatedBook") = String.Concat(value, String.Empty)
                                         rowCount += 1
                                         Exit For
                                     End If
@@ -510,24 +499,20 @@ Public Class DocumentXmlCleaner
                         ' as those books.
                         If relatedBookTable.Rows.Count = 0 Then
                             For Each value In dirtyDocumentField.Values
-                                Dim relatedPage As String
-                                relatedPage = value
                                 Dim row As DataRow
                                 row = relatedBookTable.NewRow
                                 row("RelatedDocNumber") = String.Empty
                                 row("RelatedBook") = String.Empty
-                                row("RelatedPage") = String.Concat(relatedPage, String.Empty)
+                                row("RelatedPage") = String.Concat(value, String.Empty)
                                 row("RowCount") = rowCount
                                 relatedBookTable.Rows.Add(row)
                                 rowCount += 1
                             Next
                         Else
                             For Each value In dirtyDocumentField.Values
-                                Dim relatedPage As String
-                                relatedPage = value
                                 For Each row As DataRow In relatedBookTable.Rows
                                     If row("RowCount") = rowCount Then
-                                        row("RelatedPage") = String.Concat(relatedPage, String.Empty)
+                                        row("RelatedPage") = String.Concat(value, String.Empty)
                                         rowCount += 1
                                         Exit For
                                     End If
@@ -570,19 +555,19 @@ Public Class DocumentXmlCleaner
                     Case "Mailback"
                         Dim returnDate As String = dirtyDocumentField.SingleValue
                         If returnDate.EndsWith("T") Then
-                            returnDate = Trim(returnDate.Substring(0, returnDate.Length - 3)).ToString
+                            returnDate = Trim(returnDate.Substring(0, returnDate.Length - 3))
                         End If
                         ' Empty values stay empty. Any non-empty value must parse, or DateValue
                         ' throws.
-                        If Not String.IsNullOrEmpty(returnDate) Then returnDate = CDate(DateValue(returnDate)).ToShortDateString & " " & CDate(TimeValue(returnDate)).ToLongTimeString
+                        If Not String.IsNullOrEmpty(returnDate) Then returnDate = DateValue(returnDate).ToShortDateString & " " & TimeValue(returnDate).ToLongTimeString
                         .ReturnDate = returnDate
 
                     Case "ScanDate"
                         Dim scanDate As String = dirtyDocumentField.SingleValue
                         If scanDate.EndsWith("T") Then
-                            scanDate = Trim(scanDate.Substring(0, scanDate.Length - 3)).ToString
+                            scanDate = Trim(scanDate.Substring(0, scanDate.Length - 3))
                         End If
-                        If Not String.IsNullOrEmpty(scanDate) Then scanDate = CDate(DateValue(scanDate)).ToShortDateString & " " & CDate(TimeValue(scanDate)).ToLongTimeString
+                        If Not String.IsNullOrEmpty(scanDate) Then scanDate = DateValue(scanDate).ToShortDateString & " " & TimeValue(scanDate).ToLongTimeString
                         .ScanDate = scanDate
 
                     Case "Book"
@@ -649,7 +634,6 @@ Public Class DocumentXmlCleaner
                         .BrideState = dirtyDocumentField.SingleValue
                     Case "GroomCountryZip"
                         Dim zip As String = dirtyDocumentField.SingleValue
-                        Dim cleanedZip As String = String.Empty
                         ' Numeric zips skip this trimming. For others, a dashed value keeps the
                         ' text after the last space, so "Town 12345-6789" becomes "12345-6789". An
                         ' undashed value such as "Town 12345" becomes "12345".
@@ -670,11 +654,9 @@ Public Class DocumentXmlCleaner
                         If zip.Length > 10 Then
                             zip = Right(zip, 10)
                         End If
-                        cleanedZip = Trim(zip)
-                        .GroomZip = cleanedZip
+                        .GroomZip = Trim(zip)
                     Case "BrideCountryZip"
                         Dim zip As String = dirtyDocumentField.SingleValue
-                        Dim cleanedZip As String = String.Empty
                         If Not IsNumeric(zip) Then
                             If zip.Contains("-") Then
                                 If zip.Contains(" ") Then
@@ -690,8 +672,7 @@ Public Class DocumentXmlCleaner
                         If zip.Length > 10 Then
                             zip = Right(zip, 10)
                         End If
-                        cleanedZip = Trim(zip)
-                        .BrideZip = cleanedZip
+                        .BrideZip = Trim(zip)
                     Case "GroomBirthState"
                         .GroomBirthState = dirtyDocumentField.SingleValue
                     Case "BrideBirthState"
@@ -699,14 +680,14 @@ Public Class DocumentXmlCleaner
                     Case "CeremonyDate"
                         Dim dateString As String = dirtyDocumentField.SingleValue
                         If dateString.EndsWith("T") Then
-                            dateString = Trim(dateString.Substring(0, dateString.Length - 3)).ToString
+                            dateString = Trim(dateString.Substring(0, dateString.Length - 3))
                         End If
 
 
                         If IsDate(dateString) Then
                             ' The time part is always midnight, for example "6/1/1999 12:00:00
                             ' AM". Unparseable dates become Nothing and are not logged.
-                            dateString = CDate(DateValue(dateString)).ToShortDateString & " " & CDate(TimeValue("12:00:00 AM")).ToLongTimeString
+                            dateString = DateValue(dateString).ToShortDateString & " " & TimeValue("12:00:00 AM").ToLongTimeString
                             .CeremonyDate = dateString
                         Else
                             .CeremonyDate = Nothing
@@ -714,23 +695,23 @@ Public Class DocumentXmlCleaner
                     Case "GroomDateOfBirth"
                         Dim dateString As String = dirtyDocumentField.SingleValue
                         If dateString.EndsWith("T") Then
-                            dateString = Trim(dateString.Substring(0, dateString.Length - 3)).ToString
+                            dateString = Trim(dateString.Substring(0, dateString.Length - 3))
                         End If
 
 
                         ' An unparseable date of birth is left unset.
                         If IsDate(dateString) Then
-                            dateString = CDate(DateValue(dateString)).ToShortDateString
+                            dateString = DateValue(dateString).ToShortDateString
                             .GroomDOB = dateString
                         End If
                     Case "BrideDateOfBirth"
                         Dim dateString As String = dirtyDocumentField.SingleValue
                         If dateString.EndsWith("T") Then
-                            dateString = Trim(dateString.Substring(0, dateString.Length - 3)).ToString
+                            dateString = Trim(dateString.Substring(0, dateString.Length - 3))
                         End If
 
                         If IsDate(dateString) Then
-                            dateString = CDate(DateValue(dateString)).ToShortDateString
+                            dateString = DateValue(dateString).ToShortDateString
                             .BrideDOB = dateString
                         End If
                     Case "GroomDivorcedDate"
@@ -741,11 +722,11 @@ Public Class DocumentXmlCleaner
                             dateString = Right(dateString, dateString.Length - 1)
                         End If
                         If dateString.EndsWith("T") Then
-                            dateString = Trim(dateString.Substring(0, dateString.Length - 3)).ToString
+                            dateString = Trim(dateString.Substring(0, dateString.Length - 3))
                         End If
                         If Not String.IsNullOrEmpty(dateString) Then
                             If IsDate(dateString) Then
-                                dateString = CDate(DateValue(dateString)).ToShortDateString
+                                dateString = DateValue(dateString).ToShortDateString
                                 .GroomDivorceDate = dateString
                             Else
                                 ' ErrorLog entries are separated by newlines, with none before the
@@ -765,12 +746,12 @@ Public Class DocumentXmlCleaner
                     Case "BrideDivorcedDate"
                         Dim dateString As String = dirtyDocumentField.SingleValue
                         If dateString.EndsWith("T") Then
-                            dateString = Trim(dateString.Substring(0, dateString.Length - 3)).ToString
+                            dateString = Trim(dateString.Substring(0, dateString.Length - 3))
                         End If
 
                         If Not String.IsNullOrEmpty(dateString) Then
                             If IsDate(dateString) Then
-                                dateString = CDate(DateValue(dateString)).ToShortDateString
+                                dateString = DateValue(dateString).ToShortDateString
                                 .BrideDivorceDate = dateString
                             Else
                                 .BrideDivorceDate = Nothing

@@ -19,11 +19,9 @@ Public Class LegalTextCleaner
                 Case "DocNumber"
                     docNum = datum.SingleValue
                 Case "City"
-                    Dim cityName As String = datum.SingleValue
-                    cleaned.CityName = cityName
+                    cleaned.CityName = datum.SingleValue
                 Case "Subdivision"
-                    Dim subDivName As String = datum.SingleValue
-                    cleaned.SubdivisionName = subDivName
+                    cleaned.SubdivisionName = datum.SingleValue
                 Case "Block"
                     Dim block As String = datum.SingleValue
                     If block.Length > 3 Then
@@ -129,8 +127,7 @@ Public Class LegalTextCleaner
                     End If
                 Case "Sort"
                     ' Sort is converted to Integer, so a value that cannot convert throws here.
-                    Dim sort As Integer = datum.SingleValue
-                    cleaned.Sort = sort
+                    cleaned.Sort = datum.SingleValue
                 Case "SurveyName"
                     cleaned.SurveyName = datum.SingleValue & String.Empty
                     If cleaned.SurveyName.Length > 256 Then

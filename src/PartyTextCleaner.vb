@@ -8,19 +8,15 @@ Public Class PartyTextCleaner
         For Each datum In dirtyFields
             Select Case datum.FieldName
                 Case "DocNumber"
-                    Dim docNum As String = datum.SingleValue
-                    party.DocNumber = docNum
+                    party.DocNumber = datum.SingleValue
                 Case "PartyName"
-                    Dim name As String = datum.SingleValue
-                    party.PartyName = name
+                    party.PartyName = datum.SingleValue
                 Case "PartyType"
                     ' PartyType and SortOrder are converted to Integer, so a non-numeric value
                     ' throws.
-                    Dim partyType As Integer = datum.SingleValue
-                    party.PartyType = partyType
+                    party.PartyType = datum.SingleValue
                 Case "SortOrder"
-                    Dim sort As Integer = datum.SingleValue
-                    party.SortOrder = sort
+                    party.SortOrder = datum.SingleValue
             End Select
         Next
 

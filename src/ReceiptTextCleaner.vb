@@ -27,7 +27,7 @@ Public Class ReceiptTextCleaner
                     End If
                 Case "ReceiptDate"
                     If datum.SingleValue IsNot Nothing Then
-                        Dim dateAsTextToCheck As String = datum.SingleValue.ToString()
+                        Dim dateAsTextToCheck As String = datum.SingleValue
                         ' Dates that cannot be read, or with a year of 1800 or earlier, are logged
                         ' and leave the receipt date as Nothing.
                         If IsDate(dateAsTextToCheck) AndAlso Year(CDate(dateAsTextToCheck)) > 1800 Then
