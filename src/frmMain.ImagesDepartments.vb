@@ -246,20 +246,20 @@ Partial Public Class frmMain
         Dim lstLogs As New List(Of EventLog)
         Dim eventLogConverted = New EventLog() With {.Title = "Converted", _
                                       .Details = String.Concat("Document ", strDocNumber, " was converted into Document Pro."), _
-                                      .ItemType = 2, .EventDateTime = Now.ToLongTimeString & " " & Now.ToShortDateString, _
+                                      .ItemType = EventLogItem.Document, .EventDateTime = Now.ToLongTimeString & " " & Now.ToShortDateString, _
                                       .UserID = 1, .ItemID = nDocID, .WorkStation = GetMachineName()}
         lstLogs.Add(eventLogConverted)
 
         Dim eventLogCreated = New EventLog() With {.Title = "Created", _
                                       .Details = String.Concat("Document ", strDocNumber, " created."), _
-                                      .ItemType = 2, .EventDateTime = DateValue("1/1/1900"), _
+                                      .ItemType = EventLogItem.Document, .EventDateTime = DateValue("1/1/1900"), _
                                       .ItemID = nDocID, .UserID = 1, .WorkStation = GetMachineName()}
         lstLogs.Add(eventLogCreated)
 
         If nVersion > 1 Then
             Dim eventLogModified = New EventLog() With {.Title = "Modified", _
                                       .Details = String.Concat("Document ", strDocNumber, " was modified."), _
-                                      .ItemType = 2, .EventDateTime = dtCreatedDate, _
+                                      .ItemType = EventLogItem.Document, .EventDateTime = dtCreatedDate, _
                                       .ItemID = nDocID, .UserID = 1, _
                                       .WorkStation = String.Empty}
             lstLogs.Add(eventLogModified)

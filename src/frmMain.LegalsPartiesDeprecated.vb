@@ -561,7 +561,7 @@ Partial Public Class frmMain
             lngDocID = modMain.GetDocID(conDest, strDocNumber)
             ' An empty or non-numeric sequence gives SortOrder 0.
             lngSort = Val(drSrc("GrantorSequenceNumber") & "")
-            lngPartyType = 1
+            lngPartyType = ConversionStorage.Domain.Enumerations.DocumentPartyType.firstPartyGrantors
 
             If drSrc("GrantorName-60") IsNot DBNull.Value Then
                 strName = Trim(drSrc("GrantorName-60")) & ""
@@ -616,7 +616,7 @@ Partial Public Class frmMain
             strDocNumber = Trim(drSrc("ReceivingNumber"))
             lngDocID = GetDocID(conDest, strDocNumber)
             lngSort = Val(drSrc("GranteeSequenceNumber") & "")
-            lngPartyType = 2
+            lngPartyType = ConversionStorage.Domain.Enumerations.DocumentPartyType.secondPartyGrantees
             If drSrc("GranteeName-60") IsNot DBNull.Value Then
                 strName = Trim(drSrc("GranteeName-60")) & ""
             Else

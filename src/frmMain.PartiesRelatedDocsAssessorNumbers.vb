@@ -160,7 +160,7 @@ Partial Public Class frmMain
                 dfd = New DirtyFieldData
                 dfd.DataType = ConvertedDataType.Numeric
                 dfd.FieldName = "PartyType"
-                dfd.SingleValue = 1
+                dfd.SingleValue = Enumerations.DocumentPartyType.firstPartyGrantors
                 dfdList.Add(dfd)
 
                 ' The raw name, sort order and type go through the cleaner as field entries. The
@@ -278,7 +278,7 @@ Partial Public Class frmMain
                 dfd = New DirtyFieldData
                 dfd.DataType = ConvertedDataType.Numeric
                 dfd.FieldName = "PartyType"
-                dfd.SingleValue = 2
+                dfd.SingleValue = Enumerations.DocumentPartyType.secondPartyGrantees
                 dfdList.Add(dfd)
 
                 Dim cleanedParty As CleanedUpParty = PartyTextCleaner.Clean(dfdList)
