@@ -95,29 +95,29 @@ Partial Public Class frmMain
         While rdr.Read()
             Dim sInstrName As String = String.Empty
             Dim sInstrCode As String = String.Empty
-            Dim fdtName As DirtyFieldData
-            Dim colInstruments As New List(Of DirtyFieldData)
+            Dim fdtField As DirtyFieldData
+            Dim colFields As New List(Of DirtyFieldData)
             ' Rows with a null description are skipped entirely, with no instrument stored and no
             ' log entry.
             If rdr.Item("InstrumentDescription") IsNot System.Convert.DBNull Then
                 sInstrName = Trim(rdr.Item("InstrumentDescription")) & String.Empty
-                fdtName = New DirtyFieldData
-                fdtName.DataType = ConvertedDataType.String
-                fdtName.FieldName = "InstrumentName"
-                fdtName.SingleValue = sInstrName
-                colInstruments.Add(fdtName)
+                fdtField = New DirtyFieldData
+                fdtField.DataType = ConvertedDataType.String
+                fdtField.FieldName = "InstrumentName"
+                fdtField.SingleValue = sInstrName
+                colFields.Add(fdtField)
                 sInstrCode = Trim(rdr.Item("InstrumentCode") & String.Empty)
-                fdtName = New DirtyFieldData
-                fdtName.DataType = ConvertedDataType.String
-                fdtName.FieldName = "InstrumentCode"
-                fdtName.SingleValue = sInstrCode
+                fdtField = New DirtyFieldData
+                fdtField.DataType = ConvertedDataType.String
+                fdtField.FieldName = "InstrumentCode"
+                fdtField.SingleValue = sInstrCode
                 ' The name is always added to the list, even when trimming leaves it empty. The
                 ' code is added only with a non-empty name.
                 If Not String.IsNullOrEmpty(sInstrName) Then
-                    colInstruments.Add(fdtName)
+                    colFields.Add(fdtField)
                 End If
                 'Clean up the name and code ...
-                ciProps = InstrumentTextCleaner.Clean(colInstruments)
+                ciProps = InstrumentTextCleaner.Clean(colFields)
                 'Using the cleaned upped values ...
                 'Insert the instrument into the instruments table ...
                 Dim inst As New Instrument

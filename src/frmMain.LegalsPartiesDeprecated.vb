@@ -341,7 +341,7 @@ Partial Public Class frmMain
             ' log current if the run is stopped partway.
             If lngDocID > 0 Then
                 Try
-                    ConversionStorage.DataController.legals.StoreLegal(legal)
+                    ConversionStorage.DataController.Legals.StoreLegal(legal)
                 Catch ex As Exception
                     WriteLogEntry(strDocNumber & "> exception occurred writing legal record: " & ex.Message)
                 Finally
@@ -511,7 +511,7 @@ Partial Public Class frmMain
             If lngNewDocID > 0 Then
                 Try
                     ' store legal
-                    ConversionStorage.DataController.legals.StoreLegal(legal)
+                    ConversionStorage.DataController.Legals.StoreLegal(legal)
                 Catch ex As Exception
                     WriteLogEntry(strDocNumber & "> exception occurred writing legal record: " & ex.Message)
                 Finally
